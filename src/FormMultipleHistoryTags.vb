@@ -1,0 +1,12 @@
+Public Class FormMultipleHistoryTags
+    Inherits System.Windows.Forms.Form
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
+
+End Class
