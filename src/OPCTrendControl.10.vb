@@ -241,6 +241,8 @@ Partial Public Class OPCTrendControl
         ToolStripButtonViewMove.Visible = m_ChartParameters.Toolbar.ViewMoveButtonVisible
         ToolStripButtonViewLighting.Visible = m_ChartParameters.Toolbar.ViewLightingButtonVisible
         ToolStripButtonCloseToolbar.Visible = m_ChartParameters.Toolbar.CloseButtonVisible
+        ToolStripButtonSaveData.Visible = m_ChartParameters.Toolbar.SaveDataButtonVisible
+        ToolStripButtonLoadData.Visible = m_ChartParameters.Toolbar.LoadDataButtonVisible
     End Sub
 
     Private Sub ChartSetupDataGridFont()

@@ -517,8 +517,8 @@ Partial Public Class OPCTrendControl
 
                             m_LastXDateTimeSet = True
                             m_LastXDateTimeMin = XAxisMinDateTime
-                            If Not m_Chart.Axis(StandardAxis.SecondaryY).PagingView Is Nothing Then
-                                If m_Chart.Axis(StandardAxis.SecondaryY).PagingView.Enabled Then
+                            If Not m_Chart.Axis(StandardAxis.PrimaryX).PagingView Is Nothing Then
+                                If m_Chart.Axis(StandardAxis.PrimaryX).PagingView.Enabled Then
                                     UpdateTrendPageRangeNeeded = True
                                 End If
                             End If
@@ -528,9 +528,9 @@ Partial Public Class OPCTrendControl
                                 ' zoom survives the axis moving. For example, with view 0 to 100
                                 ' and page 20 to 60, SavedLastX is 0.2 and SavedLastX2 is 1 -
                                 ' 40/100 = 0.6.
-                                SavedLastX = m_Chart.Axis(StandardAxis.SecondaryY).PageRange.Begin - m_Chart.Axis(StandardAxis.SecondaryY).ViewRange.Begin
-                                SavedLastX /= (m_Chart.Axis(StandardAxis.SecondaryY).ViewRange.End - m_Chart.Axis(StandardAxis.SecondaryY).ViewRange.Begin)
-                                SavedLastX2 = 1.0F - (m_Chart.Axis(StandardAxis.SecondaryY).ViewRange.End - m_Chart.Axis(StandardAxis.SecondaryY).PageRange.End) / (m_Chart.Axis(StandardAxis.SecondaryY).ViewRange.End - m_Chart.Axis(StandardAxis.SecondaryY).ViewRange.Begin)
+                                SavedLastX = m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin
+                                SavedLastX /= (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                                SavedLastX2 = 1.0F - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
                             End If
                             If HistoryMode = 0 Or HistoryMode = 1 Then
 
@@ -599,7 +599,7 @@ Partial Public Class OPCTrendControl
                             If ViewStartDateTime < ViewEndDateTime Then
                                 ' When the start is not before the end, the previous axis view
                                 ' stays.
-                                m_Chart.Axis(StandardAxis.SecondaryY).View = New NRangeAxisView(New NRange1DD(ViewStartDateTime.ToOADate(), ViewEndDateTime.ToOADate()))
+                                m_Chart.Axis(StandardAxis.PrimaryX).View = New NRangeAxisView(New NRange1DD(ViewStartDateTime.ToOADate(), ViewEndDateTime.ToOADate()))
                             End If
 
                             If HistoryMode = 0 Or HistoryMode = 1 Then

@@ -31,7 +31,7 @@ Partial Public Class OPCTrendControl
         MenuItemHistory.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuHistory
 
         MenuItemModifyChart.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuModifyChart
-        MenuItemAddTrendPoints.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuModifyChart
+        MenuItemAddTrendPoints.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuModifyChartPens
 
         MenuItemModifyChartRates.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuModifyChartUpdateRates
 

@@ -631,7 +631,7 @@ Partial Public Class OPCTrendControl
     End Sub
 
     Private Sub ToolStripButtonDataCursor_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripButtonDataCursor.Click
-        SetDataCursorMode(True) 'For Data Cursor # 1.
+        SetDataCursorMode() 'For Data Cursor # 1.
     End Sub
 
     Private Sub ToolStripButtonHistory_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButtonHistory.Click

@@ -101,8 +101,8 @@ Partial Public Class OPCTrendControl
                 Else    'The chart is setup but data has not been added yet.
                     'Use the current time for LastDataDateTimeSet
                     Dim dt As DateTime = Now
-                    bf.Serialize(f, dt)
                     bf.Serialize(f, dt.AddTicks(-m_ChartParameters.ChartRates.TimeFrame * 10000000))
+                    bf.Serialize(f, dt)
                 End If
                 bf.Serialize(f, m_ChartParameters.ChartRates.TimeFrame)
                 bf.Serialize(f, m_ChartParameters.ChartRates.SampleRate)
@@ -570,7 +570,7 @@ Partial Public Class OPCTrendControl
     End Function
 
     Private Sub ToolStripButtonDataCursor2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonDataCursor2.Click
-        SetDataCursorMode2(True)
+        SetDataCursorMode2()
     End Sub
 
     Private Sub MenuItemDataCursor2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemDataCursor2.Click

@@ -173,7 +173,7 @@ Partial Public Class OPCTrendControl
                             Dim tsSpanData As TimeSpan
                             Dim dblRatioOfDates As Double
                             Dim dblMSpercent As Double
-                            tsSpanHist = m_InLoadTrendDataReturnFullHistoryLastDate.Subtract(m_LoadTrendDataStartDateTime)
+                            tsSpanHist = m_LoadTrendDataEndDateTime.Subtract(m_LoadTrendDataStartDateTime)
                             tsSpanData = m_InLoadTrendDataReturnFullHistoryLastDate.Subtract(m_InLoadTrendDataReturnFullHistoryFirstDate)
 
                             dblRatioOfDates = tsSpanData.TotalMilliseconds / tsSpanHist.TotalMilliseconds
