@@ -16,7 +16,7 @@ Namespace Nevron.Chart
         Inherits NAxisBase
 
         Private ReadOnly m_Chart As NChart
-        Private m_PagingView As NAxisPagingView
+        Private m_PagingView As NAxisPagingView = New NNumericAxisPagingView()
         Private m_PageRange As NRange1DD?
 
         Friend Sub New(ByVal chart As NChart, ByVal id As Integer, ByVal orientation As AxisOrientation)
@@ -33,7 +33,7 @@ Namespace Nevron.Chart
         Public ReadOnly Property ConstLines As New NAxisConstLineCollection()
         Public ReadOnly Property Stripes As New NAxisStripeCollection()
 
-        ' Nothing until the code sets one; a new paging view starts on the whole view range.
+        ' A disabled paging view until the code sets one; a new paging view starts on the whole view range.
         Public Property PagingView As NAxisPagingView
             Get
                 Return m_PagingView
