@@ -52,12 +52,26 @@ Partial Public Class OPCTrendControl
             Catch ex As Exception
                 Return
             End Try
+            ' DataZoom installs this paging view. While it is enabled, the visible page can be a
+            ' sub-range of the view range, and the index must then be taken relative to the whole
+            ' range.
+            If Not (m_Chart.Axis(StandardAxis.PrimaryX).PagingView Is Nothing) Then
+                If m_Chart.Axis(StandardAxis.PrimaryX).PagingView.Enabled Then
+                    bViewHasBeenPaged = True
+                    ' These are the fractions of the full view range where the visible page starts
+                    ' and ends. Example: view 0..100 with page 25..75 gives iPercentMin 0.25 and
+                    ' iPercentMax 0.75. A cursor halfway across the page then maps to 0.5 * 0.5 +
+                    ' 0.25 = 0.5 of the full data.
+                    iPercentMin = (m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                    iPercentMax = 1.0 - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                End If
+            End If
+
             Dim dtBeginDateTime As DateTime
             Dim dtEndDateTime As DateTime
             If m_InHistoryMode Then
-                ' iPercentMin and iPercentMax are still 0 and 1 at this point, so this window is
-                ' always the whole time frame after m_LastXDateTimeMin. They only take page values
-                ' further down, after the cursor has been placed inside this window.
+                ' Without paging iPercentMin and iPercentMax are 0 and 1 and this window is the
+                ' whole time frame after m_LastXDateTimeMin; with paging it is the visible page.
                 dtBeginDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_HistoryTimeFrame * TimeSpan.TicksPerSecond * iPercentMin))
                 dtEndDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_HistoryTimeFrame * TimeSpan.TicksPerSecond * iPercentMax))
             ElseIf m_InLoadTrendDataMode Then
@@ -83,7 +97,7 @@ Partial Public Class OPCTrendControl
 
             tsSpan = dtEndDateTime.Subtract(dtBeginDateTime)
             tsDiff = dtCursorDateTime.Subtract(dtBeginDateTime)
-            ' This is the fraction of the time frame where the cursor lies. The range checks above
+            ' This is the fraction of the window where the cursor lies. The range checks above
             ' already keep it within 0..1, so the clamps only catch rounding.
             iPercent = tsDiff.TotalSeconds / tsSpan.TotalSeconds
             If iPercent < 0 Then
@@ -93,23 +107,8 @@ Partial Public Class OPCTrendControl
                 iPercent = 1
             End If
 
-            ' DataZoom installs this paging view. While it is enabled, the visible page can be a
-            ' sub-range of the view range, and the index must then be taken relative to the whole
-            ' range.
-            If Not (m_Chart.Axis(StandardAxis.PrimaryX).PagingView Is Nothing) Then
-                If m_Chart.Axis(StandardAxis.PrimaryX).PagingView.Enabled Then
-                    bViewHasBeenPaged = True
-                End If
-            End If
-
             Dim INT_DEFAULT_LOOKUP As Integer
             If bViewHasBeenPaged Then
-                ' These are the fractions of the full view range where the visible page starts and
-                ' ends. Example: view 0..100 with page 25..75 gives iPercentMin 0.25 and
-                ' iPercentMax 0.75. A cursor halfway across the page then maps to 0.5 * 0.5 + 0.25
-                ' = 0.5 of the full data.
-                iPercentMin = (m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
-                iPercentMax = 1.0 - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
                 If m_InHistoryMode Then
                     If m_ReturnFullHistorySelected And m_ReturnFullHistorySampleCount > 1 Then
 

@@ -121,11 +121,11 @@ Namespace C1.Win.C1FlexGrid
         Friend Sub ApplyTo(ByVal column As DataGridViewColumn)
             If m_Width >= 0 Then column.Width = m_Width
             If m_Style IsNot Nothing OrElse m_Format IsNot Nothing Then
-                Dim cellStyle As DataGridViewCellStyle
-                If m_Style Is Nothing Then
-                    cellStyle = New DataGridViewCellStyle()
-                Else
-                    cellStyle = m_Style.GridStyle.Clone()
+                Dim cellStyle As New DataGridViewCellStyle()
+                If m_Style IsNot Nothing Then
+                    ' The style's colours: Mono draws no text in cells given the header style's font.
+                    cellStyle.BackColor = m_Style.GridStyle.BackColor
+                    cellStyle.ForeColor = m_Style.GridStyle.ForeColor
                 End If
                 If m_Format IsNot Nothing Then cellStyle.Format = m_Format
                 column.DefaultCellStyle = cellStyle

@@ -17,6 +17,8 @@ Namespace Nevron.Chart.WinForm
             Charts.Add(New NCartesianChart())
             Legends.Add(New NLegend())
             Document = New NChartDocument(Me)
+            ' A resize (e.g. a strip docked beside it hidden) repaints the whole plot, not only the uncovered part.
+            SetStyle(ControlStyles.ResizeRedraw, True)
         End Sub
 
         Public ReadOnly Property Charts As New NChartCollection()

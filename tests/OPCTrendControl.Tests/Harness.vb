@@ -28,6 +28,11 @@ Public Class Harness
         End Get
     End Property
 
+    ''' <summary>Serves again after TagServer.Stop(), as a restarted service would: a new server, no clients.</summary>
+    Public Shared Sub RestartService()
+        s_Service = TagServer.Start("", 58723)
+    End Sub
+
     ''' <summary>Saves a configuration file with pens on the tags given (and whatever beforeShow sets), then shows the control.</summary>
     Public Sub New(ByVal tagPaths As String(), Optional ByVal beforeShow As Action(Of OPCTrendControl.OPCTrendControl) = Nothing, Optional ByVal modifyMode As Boolean = False)
         TagServer.LicenseMode = 2

@@ -1,0 +1,152 @@
+Imports System.IO
+Imports OPCTrendControl
+Imports Xunit
+
+''' <summary>The pen editing jobs: the browse form opened from the control's menus, against the stand-in tag service.</summary>
+Public Class PensTests
+
+    Private Shared Function Child(ByVal nodes As TreeNodeCollection, ByVal text As String) As TreeNode
+        Return nodes.Cast(Of TreeNode)().First(Function(n) n.Text = text)
+    End Function
+
+    ''' <summary>Expands the nodes named by path in turn (as a user clicks the plus signs) and selects the last.</summary>
+    Private Shared Sub Pick(ByVal form As FormBrowseTrendPoints, ByVal ParamArray path As String())
+        Dim nodes As TreeNodeCollection = form.TreeViewTags.Nodes
+        Dim node As TreeNode = Nothing
+        For i As Integer = 0 To path.Length - 1
+            node = Child(nodes, path(i))
+            If i < path.Length - 1 Then node.Expand()
+            nodes = node.Nodes
+        Next
+        form.TreeViewTags.SelectedNode = node
+    End Sub
+
+    ''' <summary>Answers Mono's file dialog (a CommonDialog form "DialogForm") with the file name given, as a user types it and clicks Open/Save.</summary>
+    Friend Shared Sub AnswerFileDialog(ByVal dialog As FileDialog, ByVal fileName As String)
+        Harness.OnDialog(Of Form)(
+            Sub(f)
+                Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = fileName
+                CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
+            End Sub, "DialogForm")
+    End Sub
+
+    <Fact>
+    Public Sub ModifyPensAddsATrendPointThatTrendsLiveAndIsSaved()
+        Using h As New Harness({"Area1.Pump.Flow.Value"})
+            Assert.True(h.WaitForData())
+            Dim finalTag As String = Nothing
+            Harness.OnDialog(Of FormBrowseTrendPoints)(
+                Sub(f)
+                    f.TreeViewServices.SelectedNode = Child(f.TreeViewServices.Nodes, "Local")
+                    Pick(f, "Area2", "Temperature", "Value")
+                    finalTag = f.TextBoxFinalTag.Text
+                    f.ButtonAddTrendPoint.PerformClick()
+                    f.ButtonOK.PerformClick()
+                End Sub)
+            h.Trend.MenuItemAddTrendPoints.PerformClick()
+
+            Assert.Equal("Area2.Temperature.Value", finalTag)
+            Assert.Equal({"Area1.Pump.Flow.Value", "Area2.Temperature.Value"}, h.Trend.Pens.Select(Function(p) p.TagPath).ToArray())
+            Assert.Equal("Oven temperature", h.Trend.Pens(1).Description)
+            Assert.Equal("degC", h.Trend.Pens(1).Units)
+            Assert.Equal(2, h.Chart.Series.Count)
+            Assert.True(h.PumpUntil(Function() h.Series(1).Values.Count > 1 AndAlso CDbl(h.Series(1).Values(h.Series(1).Values.Count - 1)) >= 150))
+            Using again As New Reopened(h.ConfigurationFile)
+                Assert.Equal({"Area1.Pump.Flow.Value", "Area2.Temperature.Value"}, again.Trend.Pens.Select(Function(p) p.TagPath).ToArray())
+                Assert.Equal("degC", again.Trend.Pens(1).Units)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>A network node typed in the node box, then DirectOPC on it: the server, a branch and an item.</summary>
+    <Fact>
+    Public Sub DirectOPCItemOnANetworkNodeTrendsLive()
+        ' This machine by its loopback address, where the stand-in service listens (its name may resolve elsewhere).
+        Dim host As String = "127.0.0.1"
+        Using h As New Harness({"Area1.Level.Value"})
+            Dim finalTag As String = Nothing
+            Harness.OnDialog(Of FormBrowseTrendPoints)(
+                Sub(f)
+                    f.TextBoxSelectedNode.Text = host
+                    f.ButtonSelectNode.PerformClick()
+                    Pick(f, "DirectOPC", "Simulation.OPCServer.1", "Area2", "Temperature.Value")
+                    finalTag = f.TextBoxFinalTag.Text
+                    f.ButtonAddTrendPoint.PerformClick()
+                    f.ButtonOK.PerformClick()
+                End Sub)
+            h.Trend.MenuItemAddTrendPoints.PerformClick()
+
+            Assert.StartsWith("\\" & host & "\DirectOPC:Area2.Temperature.Value:DirectOPCUpdateRate:", finalTag)
+            Assert.Equal(finalTag, h.Trend.Pens(1).TagPath)
+            Assert.Equal(host, h.Trend.Pens(1).NetworkNode)
+            Assert.True(h.WaitForData())
+            Assert.True(CDbl(h.Series(1).Values(h.Series(1).Values.Count - 1)) >= 150)
+        End Using
+    End Sub
+
+    ''' <summary>CSV export then import (from the Edit button's menu) gives the same pens; exporting none is refused.</summary>
+    <Fact>
+    Public Sub CsvExportThenImportGivesTheSamePens()
+        Dim csv As String = Path.Combine(Path.GetTempPath(), "opctrend-" & Guid.NewGuid().ToString("N") & ".csv")
+        Using h As New Harness({"Area1.Pump.Flow.Value", "Area1.Level.Value"},
+                               Sub(t)
+                                   t.Pens(0).Gain = 2
+                                   t.Pens(0).Description = "Flow"
+                                   t.Pens(1).LineBorderColor = Drawing.Color.Red
+                               End Sub)
+            Dim before As ClassPen() = h.Trend.Pens
+            Dim seen As New List(Of String)
+            Dim afterImport As String() = Nothing
+            Harness.OnDialog(Of FormBrowseTrendPoints)(
+                Sub(f)
+                    AnswerFileDialog(f.SaveFileDialog_ExportCSV, csv)
+                    f.MenuItemMainCSVExport.PerformClick()
+                    f.MenuItemDeleteAllTags.PerformClick()
+                    seen = Harness.OnDialog(Of Form)(Sub(m) m.Close(), "MessageBoxForm")
+                    f.MenuItemMainCSVExport.PerformClick()
+                    AnswerFileDialog(f.OpenFileDialog_ImportCSV, csv)
+                    f.MenuItemMainCSVImport.PerformClick()
+                    afterImport = f.ListViewTrendPointsToAdd.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
+                    f.ButtonOK.PerformClick()
+                End Sub)
+            h.Trend.MenuItemModifyMenuPens.PerformClick()
+
+            Assert.Equal({"Cannot Export Pens: OK"}, seen)
+            Assert.Equal({"Area1.Pump.Flow.Value", "Area1.Level.Value"}, afterImport)
+            Dim after As ClassPen() = h.Trend.Pens
+            Assert.Equal(before.Select(Function(p) p.TagPath & "|" & p.Description & "|" & p.Gain & "|" & p.LineBorderColor.ToArgb() & "|" & p.TrendOrder),
+                         after.Select(Function(p) p.TagPath & "|" & p.Description & "|" & p.Gain & "|" & p.LineBorderColor.ToArgb() & "|" & p.TrendOrder))
+        End Using
+        File.Delete(csv)
+    End Sub
+
+End Class
+
+''' <summary>A second control started on a saved configuration file, shown as the example shows it, not running.</summary>
+Friend Class Reopened
+    Implements IDisposable
+
+    Public ReadOnly Trend As New OPCTrendControl.OPCTrendControl()
+    Public ReadOnly Form As New Form With {.Width = 900, .Height = 600}
+
+    Public Sub New(ByVal file As String)
+        Trend.ConfigurationFile = file
+        Trend.AutoRuntime = False
+        Trend.Dock = DockStyle.Fill
+        Form.Controls.Add(Trend)
+        Form.Show()
+        Harness.Pump(0.1)
+    End Sub
+
+    Public ReadOnly Property ChartControl As Nevron.Chart.WinForm.NChartControl
+        Get
+            Return Trend.Controls.OfType(Of Nevron.Chart.WinForm.NChartControl)().First()
+        End Get
+    End Property
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Form.Close()
+        Form.Dispose()
+    End Sub
+End Class
