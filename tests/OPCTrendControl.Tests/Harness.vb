@@ -121,6 +121,30 @@ Public Class Harness
         Return seen
     End Function
 
+    ''' <summary>Closes the next message box (Mono's "MessageBoxForm"); returns the list that receives its text.</summary>
+    Public Shared Function CloseMessageBox() As List(Of String)
+        Return OnDialog(Of Form)(Sub(f) f.Close(), "MessageBoxForm")
+    End Function
+
+    ''' <summary>Answers the next file dialog (Mono's "DialogForm") with the file name, as a user types it and clicks Save or Open.</summary>
+    Public Shared Sub AnswerFileDialog(ByVal fileName As String)
+        OnDialog(Of Form)(
+            Sub(f)
+                Dim all As Control() = Descendants(f).ToArray()
+                all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = fileName
+                all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save" OrElse b.Text.Replace("&", "") = "Open").PerformClick()
+            End Sub, "DialogForm")
+    End Sub
+
+    Public Shared Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
+
+    ''' <summary>Opens a menu as a right click would (its Popup handler sets which items show).</summary>
+    Public Shared Sub Popup(ByVal menu As Menu)
+        menu.GetType().GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(menu, {EventArgs.Empty})
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Form.Close()
         Trend.Dispose()

@@ -41,11 +41,6 @@ Public Class HistoryTests
             End Sub)
     End Function
 
-    ''' <summary>Closes the next message box; returns the list that receives its caption.</summary>
-    Private Shared Function CloseMessageBox() As List(Of String)
-        Return Harness.OnDialog(Of Form)(Sub(f) f.Close(), "MessageBoxForm")
-    End Function
-
     ''' <summary>Runs a property's UITypeEditor as a property grid does, with an editor service that shows the dialog modally.</summary>
     Private Shared Function EditProperty(ByVal component As Object, ByVal propertyName As String) As Object
         Dim prop As PropertyDescriptor = TypeDescriptor.GetProperties(component)(propertyName)
@@ -293,7 +288,7 @@ Public Class HistoryTests
         Using h As New Harness({"Area1.Pump.Speed.Value"})
             Assert.True(h.WaitForData())
             Dim [end] As Date = RecentEnd()
-            Dim messages = CloseMessageBox()
+            Dim messages = Harness.CloseMessageBox()
             Dim seen = AnswerHistoryDates([end], [end].AddMinutes(-1))
             h.Trend.ToolStripButtonHistory.PerformClick()
             Assert.Single(seen)
@@ -310,7 +305,7 @@ Public Class HistoryTests
         ' Area2.Pressure.Value is not logged.
         Using h As New Harness({"Area2.Pressure.Value"})
             Assert.True(h.WaitForData())
-            Dim messages = CloseMessageBox()
+            Dim messages = Harness.CloseMessageBox()
             h.Trend.HistorySelect(RecentEnd().AddMinutes(-1), RecentEnd())
             Assert.True(Harness.PumpUntil(Function() messages.Count > 0, 5))
             Assert.StartsWith("No History Tags Found", messages(0))
@@ -320,7 +315,7 @@ Public Class HistoryTests
         Using h As New Harness({"Area1.Pump.Flow.Value"})
             Assert.True(h.WaitForData())
             Dim picked = Harness.OnDialog(Of FormMultipleHistoryTags)(Sub(f) f.ButtonOK.PerformClick())
-            Dim messages = CloseMessageBox()
+            Dim messages = Harness.CloseMessageBox()
             h.Trend.HistorySelect(RecentEnd().AddMinutes(-1), RecentEnd())
             Assert.Single(picked)
             Assert.True(Harness.PumpUntil(Function() messages.Count > 0, 5))

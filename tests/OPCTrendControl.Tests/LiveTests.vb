@@ -89,12 +89,6 @@ Public Class LiveTests
         End Try
     End Sub
 
-    ''' <summary>Opens the right-click menu as a right click would (its Popup sets which items show).</summary>
-    Private Shared Sub PopupMenu(ByVal h As Harness)
-        GetType(ContextMenu).GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
-            .Invoke(h.Trend.ContextMenuTrendWindow, New Object() {EventArgs.Empty})
-    End Sub
-
     ''' <summary>True when the newest sample moves on within the time given (a sample a second comes in).</summary>
     Private Shared Function Updating(ByVal h As Harness, ByVal seconds As Double) As Boolean
         Dim before As Date = LastTime(h)
@@ -113,14 +107,14 @@ Public Class LiveTests
             Assert.True(h.Trend.ToolStripButtonStopRuntime.Checked)
             Assert.Null(Harness.Service.SyncGetChartData(cid, 1, 60))
             Assert.False(Updating(h, 2.5))
-            PopupMenu(h)
+            Harness.Popup(h.Trend.ContextMenuTrendWindow)
             Assert.False(h.Trend.MenuItemFreeze.Visible)
             Assert.True(h.Trend.MenuItemUnFreeze.Visible)
 
             h.Trend.MenuItemUnFreeze.PerformClick()
             Assert.True(h.Trend.Runtime)
             Assert.True(Updating(h, 5))
-            PopupMenu(h)
+            Harness.Popup(h.Trend.ContextMenuTrendWindow)
             Assert.True(h.Trend.MenuItemFreeze.Visible)
             Assert.False(h.Trend.MenuItemUnFreeze.Visible)
 

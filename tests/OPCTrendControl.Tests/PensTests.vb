@@ -21,16 +21,6 @@ Public Class PensTests
         form.TreeViewTags.SelectedNode = node
     End Sub
 
-    ''' <summary>Answers Mono's file dialog (a CommonDialog form "DialogForm") with the file name given, as a user types it and clicks Open/Save.</summary>
-    Friend Shared Sub AnswerFileDialog(ByVal dialog As FileDialog, ByVal fileName As String)
-        Harness.OnDialog(Of Form)(
-            Sub(f)
-                Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(dialog), ComboBox).Text = fileName
-                CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(dialog), Button).PerformClick()
-            End Sub, "DialogForm")
-    End Sub
-
     <Fact>
     Public Sub ModifyPensAddsATrendPointThatTrendsLiveAndIsSaved()
         Using h As New Harness({"Area1.Pump.Flow.Value"})
@@ -100,12 +90,12 @@ Public Class PensTests
             Dim afterImport As String() = Nothing
             Harness.OnDialog(Of FormBrowseTrendPoints)(
                 Sub(f)
-                    AnswerFileDialog(f.SaveFileDialog_ExportCSV, csv)
+                    Harness.AnswerFileDialog(csv)
                     f.MenuItemMainCSVExport.PerformClick()
                     f.MenuItemDeleteAllTags.PerformClick()
-                    seen = Harness.OnDialog(Of Form)(Sub(m) m.Close(), "MessageBoxForm")
+                    seen = Harness.CloseMessageBox()
                     f.MenuItemMainCSVExport.PerformClick()
-                    AnswerFileDialog(f.OpenFileDialog_ImportCSV, csv)
+                    Harness.AnswerFileDialog(csv)
                     f.MenuItemMainCSVImport.PerformClick()
                     afterImport = f.ListViewTrendPointsToAdd.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray()
                     f.ButtonOK.PerformClick()

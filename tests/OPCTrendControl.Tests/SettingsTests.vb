@@ -6,10 +6,6 @@ Imports Xunit
 ''' <summary>The settings dialogs, the configuration file, modify mode and the toolbar and menu settings.</summary>
 Public Class SettingsTests
 
-    Private Shared Sub Popup(ByVal menu As Menu)
-        menu.GetType().GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(menu, {EventArgs.Empty})
-    End Sub
-
     Private Shared Function Header(ByVal chart As Nevron.Chart.WinForm.NChartControl) As String
         Return String.Join("|", chart.Labels.Cast(Of NLabel)().Select(Function(l) l.Text))
     End Function
@@ -95,7 +91,7 @@ Public Class SettingsTests
                                    t.Toolbar.LoadDataButtonVisible = False
                                    t.Toolbar.EnableRuntimeMenuModifyChartPens = False
                                End Sub)
-            Popup(h.Trend.ContextMenuTrendWindow)
+            Harness.Popup(h.Trend.ContextMenuTrendWindow)
             Assert.False(h.Trend.ToolStripButtonSaveData.Available)
             Assert.False(h.Trend.ToolStripButtonLoadData.Available)
             Assert.False(h.Trend.MenuItemAddTrendPoints.Visible)
@@ -103,7 +99,7 @@ Public Class SettingsTests
 
             h.Trend.Toolbar.SaveDataButtonVisible = True
             h.Trend.Toolbar.EnableRuntimeMenuModifyChartPens = True
-            Popup(h.Trend.ContextMenuTrendWindow)
+            Harness.Popup(h.Trend.ContextMenuTrendWindow)
             Assert.True(h.Trend.ToolStripButtonSaveData.Available)
             Assert.False(h.Trend.ToolStripButtonLoadData.Available)
             Assert.True(h.Trend.MenuItemAddTrendPoints.Visible)

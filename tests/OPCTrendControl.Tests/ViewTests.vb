@@ -136,7 +136,7 @@ Public Class ViewTests
             Using h As New Harness({"Area1.Pump.Flow.Value", "Area1.Level.Value"})
                 Assert.True(h.WaitForData())
                 h.Trend.StopRuntime()
-                Harness.OnDialog(Of Form)(Sub(f) ChooseFile(f, trendFile, "Save"), "DialogForm")
+                Harness.AnswerFileDialog(trendFile)
                 h.Trend.ToolStripButtonSaveData.PerformClick()
                 times = Items(h.Series(0).XValues)
                 flow = Items(h.Series(0).Values)
@@ -147,7 +147,7 @@ Public Class ViewTests
 
             Using h As New Harness({"Area2.Pressure.Value"})
                 Assert.True(h.WaitForData())
-                Harness.OnDialog(Of Form)(Sub(f) ChooseFile(f, trendFile, "Open"), "DialogForm")
+                Harness.AnswerFileDialog(trendFile)
                 h.Trend.MenuItemLoadData.PerformClick()
                 Assert.False(h.Trend.Runtime)
                 Assert.Equal(2, h.Chart.Series.Count)
@@ -204,7 +204,7 @@ Public Class ViewTests
     <Fact>
     Public Sub PrintShowsThePrintDialogOnTheChart()
         Using h As New Harness({"Area1.Pump.Flow.Value"})
-            Dim seen As List(Of String) = Harness.OnDialog(Of Form)(Sub(f) FindControls(f).OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick(), "DialogForm")
+            Dim seen As List(Of String) = Harness.OnDialog(Of Form)(Sub(f) Harness.Descendants(f).OfType(Of Button)().First(Function(b) b.Text = "Cancel").PerformClick(), "DialogForm")
             h.Trend.ToolStripButtonPrint.PerformClick()
             Assert.StartsWith("Print:", Assert.Single(seen))
             Assert.NotNull(h.Field("m_PrintManager"))
@@ -289,16 +289,5 @@ Public Class ViewTests
     Private Shared Function Items(ByVal data As NDataSeriesDouble) As Object()
         Return Enumerable.Range(0, data.Count).Select(Function(i) data(i)).ToArray()
     End Function
-
-    Private Shared Function FindControls(ByVal parent As Control) As IEnumerable(Of Control)
-        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(FindControls(c)))
-    End Function
-
-    ' Types the file name into the file dialog and presses its Save or Open button.
-    Private Shared Sub ChooseFile(ByVal dialog As Form, ByVal file As String, ByVal button As String)
-        Dim all As Control() = FindControls(dialog).ToArray()
-        all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-        all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = button).PerformClick()
-    End Sub
 
 End Class
