@@ -236,6 +236,8 @@ Partial Public Class OPCTrendControl
         ' grid layout calls, so those layouts take space from the filled chart.
         m_ChartControl.Dock = System.Windows.Forms.DockStyle.Fill
         m_ChartControl.BringToFront()
+        ' In modify mode the modify button stays above the chart.
+        If m_ModifyMode Then ButtonModify.BringToFront()
 
         ChartSetupToolbarPosition()
         DataViewSetupToolbarPosition()

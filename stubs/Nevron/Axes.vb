@@ -28,10 +28,22 @@ Namespace Nevron.Chart
         Public ReadOnly Property AxisId As Integer
         Public ReadOnly Property Orientation As AxisOrientation
         Public Property Visible As Boolean = True
-        Public Property View As NAxisView = New NContentAxisView()
+        Private m_View As NAxisView = New NContentAxisView()
         Public Property Anchor As NAxisAnchor = New NAxisAnchor()
         Public ReadOnly Property ConstLines As New NAxisConstLineCollection()
         Public ReadOnly Property Stripes As New NAxisStripeCollection()
+
+        ' While the paging view is enabled, a range view set moves the page shown within the whole view.
+        Public Property View As NAxisView
+            Get
+                Return m_View
+            End Get
+            Set(ByVal value As NAxisView)
+                m_View = value
+                Dim rangeView As NRangeAxisView = TryCast(value, NRangeAxisView)
+                If rangeView IsNot Nothing AndAlso Paged Then m_PageRange = rangeView.Range
+            End Set
+        End Property
 
         ' A disabled paging view until the code sets one; a new paging view starts on the whole view range.
         Public Property PagingView As NAxisPagingView
@@ -56,11 +68,25 @@ Namespace Nevron.Chart
         End Property
 
         ' The range a range view was given, or else the range of the values shown on this axis (0..1 when none).
+        ' While the paging view is enabled it is always the range of those values: the page is a part of it.
         Public ReadOnly Property ViewRange As NRange1DD
             Get
                 Dim rangeView As NRangeAxisView = TryCast(View, NRangeAxisView)
-                If rangeView IsNot Nothing Then Return rangeView.Range
+                If rangeView IsNot Nothing AndAlso Not Paged Then Return rangeView.Range
                 Return ContentRange()
+            End Get
+        End Property
+
+        ' The range drawn: the page while the paging view is enabled, else the view range.
+        Friend ReadOnly Property ShownRange As NRange1DD
+            Get
+                Return If(Paged, PageRange, ViewRange)
+            End Get
+        End Property
+
+        Private ReadOnly Property Paged As Boolean
+            Get
+                Return m_PagingView IsNot Nothing AndAlso m_PagingView.Enabled
             End Get
         End Property
 

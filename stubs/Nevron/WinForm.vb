@@ -61,7 +61,7 @@ Namespace Nevron.Chart.WinForm
 
         ' A polyline over the primary X axis and the first vertical axis the series is shown on; gaps break it.
         Private Shared Sub DrawSeries(ByVal g As Graphics, ByVal chart As NChart, ByVal series As NLineSeries, ByVal area As RectangleF)
-            Dim xRange As NRange1DD = chart.Axis(StandardAxis.PrimaryX).ViewRange
+            Dim xRange As NRange1DD = chart.Axis(StandardAxis.PrimaryX).ShownRange
             Dim yAxis As NAxis = chart.Axis(StandardAxis.PrimaryY)
             For Each axis As NAxis In chart.Axes
                 If axis.Orientation = AxisOrientation.Vertical AndAlso series.IsDisplayedOnAxis(axis.AxisId) Then
@@ -69,7 +69,7 @@ Namespace Nevron.Chart.WinForm
                     Exit For
                 End If
             Next
-            Dim yRange As NRange1DD = yAxis.ViewRange
+            Dim yRange As NRange1DD = yAxis.ShownRange
             Dim lineColor As Color = series.BorderStyle.Color
             If lineColor.IsEmpty Then lineColor = Color.Black
             Dim points As New List(Of PointF)()

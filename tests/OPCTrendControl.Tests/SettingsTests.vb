@@ -77,6 +77,18 @@ Public Class SettingsTests
             Assert.False(h.Trend.Runtime)
             Assert.Equal(0, CType(h.Field("colOPCSystems"), SortedList).Count)
             Assert.True(h.Trend.ButtonModify.Visible)
+            ' The button is above the chart, and its click opens the modify menu, closed again as soon as it shows.
+            Dim button As Button = h.Trend.ButtonModify
+            Assert.Same(button, h.Trend.GetChildAtPoint(New Point(button.Left + button.Width \ 2, button.Top + button.Height \ 2)))
+            Dim opened As Boolean = False
+            Dim menuWindow As Reflection.FieldInfo = GetType(Menu).GetField("Wnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            AddHandler h.Trend.ContextMenuModify.Popup,
+                Sub()
+                    opened = True
+                    h.Trend.BeginInvoke(New Action(Sub() CType(menuWindow.GetValue(h.Trend.ContextMenuModify), Control).Hide()))
+                End Sub
+            button.PerformClick()
+            Assert.True(opened)
             h.Trend.ModifyMode = False
             Assert.False(h.Trend.ButtonModify.Visible)
         End Using

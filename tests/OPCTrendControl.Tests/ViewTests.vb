@@ -86,6 +86,30 @@ Public Class ViewTests
     End Sub
 
     <Fact>
+    Public Sub ALiveZoomKeepsItsPartOfEachNewTimeFrameAndTheCursorReadsInIt()
+        Using h As New Harness({"Area1.Pump.Flow.Value", "Area1.Level.Value"})
+            Assert.True(h.WaitForData())
+            Dim x As NAxis = h.Chart.Axis(StandardAxis.PrimaryX)
+            h.Trend.ToolStripButtonDataZoom.PerformClick()
+            ' The zoom drag pages the axis onto the middle half of the 600 s time frame.
+            Dim whole As NRange1DD = x.ViewRange
+            x.PagingView.Enabled = True
+            x.PageRange = New NRange1DD(whole.Begin + (whole.End - whole.Begin) / 4, whole.End - (whole.End - whole.Begin) / 4)
+            For packet As Integer = 1 To 4
+                Dim frameStart As Double = CDbl(h.Series(0).XValues(0))
+                Assert.True(Harness.PumpUntil(Function() CDbl(h.Series(0).XValues(0)) > frameStart, 5))
+                frameStart = CDbl(h.Series(0).XValues(0))
+                Assert.Equal(150, (x.PageRange.Begin - frameStart) * 86400, 1)
+                Assert.Equal(450, (x.PageRange.End - frameStart) * 86400, 1)
+            Next
+            h.Trend.ToolStripButtonStopRuntime.PerformClick()
+            h.Trend.ShowDataCursor()
+            h.Trend.MoveDataCursorToSpecificDateAndTime(Date.FromOADate(CDbl(h.Series(0).XValues(200))))
+            AssertLegendShowsSample(h, 200)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DataCursorsShowThePensValuesAtTheirTimeAndTheButtonsTurnThemOff()
         Using h As New Harness({"Area1.Pump.Flow.Value", "Area1.Level.Value"})
             Assert.True(h.WaitForData())
