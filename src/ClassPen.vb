@@ -568,5 +568,6 @@ Class HistoryTagEditor
         Else
             EditValue = value
         End If
+        EditingControl.Dispose()
     End Function
 End Class

@@ -71,7 +71,13 @@ Friend Class ClassPendingGetOPCSystemsAsync
         Dim oc As OpenMethod = CType(ar.AsyncState, OpenMethod)
         Dim iopcsystemstemp As OPCSystemsInterface.IOPCSystems
         ' Calling EndInvoke they unbox and AddRef the Obj or Proxy.
-        iopcsystemstemp = CType(oc.EndInvoke(ar), IOPCSystems)
+        Try
+            iopcsystemstemp = CType(oc.EndInvoke(ar), IOPCSystems)
+        Catch ex As Exception
+            ' The lookup failed; this runs on a pool thread, so the failure is reported through Done.
+            m_Done = True
+            Exit Sub
+        End Try
         If iopcsystemstemp Is Nothing = True Then
             'Nothing returned
             m_Done = True

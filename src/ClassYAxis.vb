@@ -7,7 +7,7 @@ Imports System.ComponentModel
 
 ''' <summary>
 ''' Settings for the vertical axis: scaling, labels, major and minor grid lines and a highlight
-''' band. The object saves itself with version number 2, and version 1 streams still load.
+''' band. The object saves itself with version number 3, and version 1 and 2 streams still load.
 ''' </summary>
 <Serializable(), Category("OPC Systems"), Description("Y Axis")> _
 Public Class ClassYAxis
@@ -429,6 +429,10 @@ Public Class ClassYAxis
         If versionNum >= 2 Then
             m_ScaleRangeRound = info.GetBoolean("ScaleRangeRound")
         End If
+        ' The stacked chart margin exists only in version 3 streams; older data keeps the default.
+        If versionNum >= 3 Then
+            m_StackedChartMarginPct = info.GetDouble("YAxisStackedChartMarginPct")
+        End If
     End Sub
 
     Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
@@ -436,7 +440,7 @@ Public Class ClassYAxis
         Dim idx As Integer
 
         'set version number
-        Dim versionNum As Integer = 2
+        Dim versionNum As Integer = 3
 
         ' Raising this number needs a matching versionNum >= n block in the constructor. The
         ' earlier keys must still be written so the existing version blocks can find them.
@@ -475,6 +479,7 @@ Public Class ClassYAxis
         ' This is the version 2 key. Unlike the others, it has no YAxis prefix, and it must match
         ' the constructor's read exactly.
         info.AddValue("ScaleRangeRound", m_ScaleRangeRound)
+        info.AddValue("YAxisStackedChartMarginPct", m_StackedChartMarginPct)
 
     End Sub
 

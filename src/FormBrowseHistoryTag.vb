@@ -239,7 +239,10 @@ Public Class FormBrowseHistoryTag
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         ' Group nodes sit at the root of TreeViewTags, so FullPath here is just the database name
         ' passed to GetHistoryTagNames.
+        ' ShowTags turns selection back on when it is done, so the setting of a bulk expand is restored.
+        Dim SelectionEnabled As Boolean = EnableTagSelection
         If e.Node.Tag = "Group" Then ShowTags(ServiceNodeSelected, e.Node.FullPath, e.Node)
+        EnableTagSelection = SelectionEnabled
         If EnableTagSelection = False Then Exit Sub
         ' Expanding also selects the node, so the text box follows the expanded node.
         TreeViewTags_AfterSelect(sender, e)

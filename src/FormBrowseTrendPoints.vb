@@ -122,6 +122,7 @@ Public Class FormBrowseTrendPoints
             Dim Trend As ClassPen
 
             m_Pens.Clear()
+            m_ColPenIndexes.Clear()
 
             For Each Pen In Value
                 If Pen Is Nothing Then
@@ -888,7 +889,7 @@ Public Class FormBrowseTrendPoints
         End If
 
         'Check if has already expanded, if so then go to the next folder
-        If e.Node.FirstNode.Tag = "Empty" Then
+        If e.Node.FirstNode IsNot Nothing AndAlso e.Node.FirstNode.Tag = "Empty" Then
 
             'Expand the Node with first level search.
 
@@ -1018,8 +1019,8 @@ Public Class FormBrowseTrendPoints
                 Dim OPCTags() As String = mOPCSystems.GetBrowseOPCItems3(NetworkNodePath, BrowsingInstanceKey, OPCServerPath, OPCPathToNode)
                 If OPCTags Is Nothing Then Return
 
-                ' On an item-browse error the node is collapsed and removed from the tree instead
-                ' of being left half loaded.
+                ' On an item-browse error the node is collapsed and removed from the tree (an OPC
+                ' server node is only emptied) instead of being left half loaded.
                 If OPCTags.GetLength(0) > 1 Then
                     If OPCTags(0) = "Error" Then
                         MessageBox.Show(OPCTags(1), "Error Returning OPC Items", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -1027,7 +1028,7 @@ Public Class FormBrowseTrendPoints
                         'Collapse the Nodes
                         e.Node.Collapse()
 
-                        If e.Node.Tag <> "Server" Then
+                        If e.Node.Tag <> "OPCServerYanwer2719KE" Then
                             Try
                                 e.Node.Remove()
                             Catch ex As Exception
@@ -1759,7 +1760,7 @@ Public Class FormBrowseTrendPoints
 
                 Do
                     data = reader.ReadLine()
-                    If Not data Is Nothing And data.Length > 0 Then
+                    If Not data Is Nothing AndAlso data.Length > 0 Then
                         'Split the line for parsing
                         Penstmp = data.Split(","c)
 
@@ -1894,12 +1895,12 @@ Public Class FormBrowseTrendPoints
 
                         If LineBorderStylePercentFactorIndex > -1 Then Pen.LineBorderStyleFactor = CInt(Val(Penstmp(LineBorderStylePercentFactorIndex)))
 
-                        ' CSVExport writes colors as names, which Color.FromName reads back.
-                        If LineBorderColorIndex > -1 Then Pen.LineBorderColor = System.Drawing.Color.FromName(Penstmp(LineBorderColorIndex))
+                        ' CSVExport writes colors as names or as #RRGGBB, which FromHtml reads back.
+                        If LineBorderColorIndex > -1 Then Pen.LineBorderColor = ColorTranslator.FromHtml(Penstmp(LineBorderColorIndex))
 
                         If LineBorderWidthIndex > -1 Then Pen.LineBorderWidth = CInt(Val(Penstmp(LineBorderWidthIndex)))
 
-                        If LineFillColorategoryIndex > -1 Then Pen.LineFillColor = System.Drawing.Color.FromName(Penstmp(LineFillColorategoryIndex))
+                        If LineFillColorategoryIndex > -1 Then Pen.LineFillColor = ColorTranslator.FromHtml(Penstmp(LineFillColorategoryIndex))
 
 
                         If MarkerStyleIndex > -1 Then
@@ -1939,11 +1940,11 @@ Public Class FormBrowseTrendPoints
                         End If
 
                         If MarkerBorderColorIndex > -1 Then
-                            Pen.MarkerBorderColor = System.Drawing.Color.FromName(Penstmp(MarkerBorderColorIndex))
+                            Pen.MarkerBorderColor = ColorTranslator.FromHtml(Penstmp(MarkerBorderColorIndex))
                         End If
 
                         If MarkerFillColorIndex > -1 Then
-                            Pen.MarkerFillColor = System.Drawing.Color.FromName(Penstmp(MarkerFillColorIndex))
+                            Pen.MarkerFillColor = ColorTranslator.FromHtml(Penstmp(MarkerFillColorIndex))
                         End If
 
 
@@ -2007,8 +2008,8 @@ Public Class FormBrowseTrendPoints
                         End If
                     End If
 
-                    'Insert the Pen into the collection
-                    If FoundPen = False Then
+                    'Insert the Pen into the collection; a blank line or the end of the file adds none
+                    If FoundPen = False AndAlso data <> "" Then
                         ' Imported pens are appended in file order whatever their Trend Order; the
                         ' Pens getter sorts them when read.
                         PenIndex = m_Pens.Count + 1
@@ -2030,6 +2031,7 @@ Public Class FormBrowseTrendPoints
                     reader.Close()
                 Catch ex2 As Exception
                 End Try
+                MessageBox.Show(ex.Message, "Pen CSV Import Stopped", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             End Try
         End If
@@ -2126,15 +2128,16 @@ Public Class FormBrowseTrendPoints
                         penstr &= "," & Pen.LineBorderStyleFactor.ToString
 
                         ' Color.ToString gives "Color [Red]" for a named color; stripping the
-                        ' wrapper leaves "Red" for Color.FromName on import.
-                        LineColor = Pen.LineBorderColor.ToString
+                        ' wrapper leaves "Red" for import. Other colors are written as #RRGGBB,
+                        ' which holds no comma.
+                        LineColor = If(Pen.LineBorderColor.IsNamedColor, Pen.LineBorderColor.ToString, ColorTranslator.ToHtml(Pen.LineBorderColor))
                         LineColor = LineColor.Replace("Color [", "")
                         LineColor = LineColor.Replace("]", "")
                         penstr &= "," & LineColor
 
                         penstr &= "," & Pen.LineBorderWidth.ToString("0")
 
-                        LineColor = Pen.LineFillColor.ToString
+                        LineColor = If(Pen.LineFillColor.IsNamedColor, Pen.LineFillColor.ToString, ColorTranslator.ToHtml(Pen.LineFillColor))
                         LineColor = LineColor.Replace("Color [", "")
                         LineColor = LineColor.Replace("]", "")
                         penstr &= "," & LineColor
@@ -2170,12 +2173,12 @@ Public Class FormBrowseTrendPoints
 
                         penstr &= "," & Pen.MarkerSize.ToString("0")
 
-                        LineColor = Pen.MarkerBorderColor.ToString
+                        LineColor = If(Pen.MarkerBorderColor.IsNamedColor, Pen.MarkerBorderColor.ToString, ColorTranslator.ToHtml(Pen.MarkerBorderColor))
                         LineColor = LineColor.Replace("Color [", "")
                         LineColor = LineColor.Replace("]", "")
                         penstr &= "," & LineColor
 
-                        LineColor = Pen.MarkerFillColor.ToString
+                        LineColor = If(Pen.MarkerFillColor.IsNamedColor, Pen.MarkerFillColor.ToString, ColorTranslator.ToHtml(Pen.MarkerFillColor))
                         LineColor = LineColor.Replace("Color [", "")
                         LineColor = LineColor.Replace("]", "")
                         penstr &= "," & LineColor

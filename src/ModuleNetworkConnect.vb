@@ -19,7 +19,8 @@ Module ModuleNetworkConnect
             Try
                 bfsp = New BinaryServerFormatterSinkProvider()
 
-                bfsp.TypeFilterLevel = System.Runtime.Serialization.Formatters.TypeFilterLevel.Full
+                ' Low: the service's calls back to this client carry only plain data.
+                bfsp.TypeFilterLevel = System.Runtime.Serialization.Formatters.TypeFilterLevel.Low
 
                 tcpprop = New Hashtable()
                 tcpprop.Add("port", 0)

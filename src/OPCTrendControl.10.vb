@@ -302,6 +302,7 @@ Partial Public Class OPCTrendControl
             ' removed.
             ChartSetupTrendPens(True, True)
         End If
+        FormBrowseTrendPointsObj.Dispose()
     End Sub
 
     Private Sub MenuItemAddTrendPoints_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItemAddTrendPoints.Click
@@ -365,6 +366,7 @@ Partial Public Class OPCTrendControl
         Catch ex As Exception
 
         End Try
+        FormChartPropertiesObj.Dispose()
     End Sub
 
     ''' <summary>

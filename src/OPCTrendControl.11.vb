@@ -822,6 +822,7 @@ Partial Public Class OPCTrendControl
                                                         End If
 
                                                     Catch ex As Exception
+                                                        NewBadValueAvail = True
                                                     End Try
 
                                                 Else

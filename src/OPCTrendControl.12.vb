@@ -128,7 +128,8 @@ Partial Public Class OPCTrendControl
                                             Next
                                         End SyncLock
                                         If Failure = False Then
-                                            LabelNodeFailure.Visible = False
+                                            ' This runs on a pool thread, so the label is hidden on its own thread.
+                                            LabelNodeFailure.BeginInvoke(New MethodInvoker(AddressOf LabelNodeFailure.Hide))
                                             m_OneOrMoreNodesIsInFailure = False
                                         End If
                                     End If
@@ -270,12 +271,14 @@ Partial Public Class OPCTrendControl
 
     Public Sub LoadConfiguration()
         If m_DataConfigurationFile = "" Then Exit Sub
+        Dim stream As FileStream = Nothing
         Try
-            Dim stream As New FileStream(m_DataConfigurationFile, FileMode.Open)
+            stream = New FileStream(m_DataConfigurationFile, FileMode.Open)
             Dim formatter As New BinaryFormatter()
             m_ChartParameters = CType(formatter.Deserialize(stream), ClassChartParameters)
             stream.Close()
         Catch ex As Exception
+            If stream IsNot Nothing Then stream.Close()
         End Try
 
         If m_SkipModifyCheck = False Then InitChart()
@@ -316,7 +319,8 @@ Partial Public Class OPCTrendControl
                             Exit Sub
                         End If
                     Next
-                    LabelNodeFailure.Visible = False
+                    ' Packets arrive on a remoting thread, so the label is hidden on its own thread.
+                    LabelNodeFailure.BeginInvoke(New MethodInvoker(AddressOf LabelNodeFailure.Hide))
                     m_OneOrMoreNodesIsInFailure = False
                 End If
             End If

@@ -30,7 +30,10 @@ Partial Public Class OPCTrendControl
 
             m_LastUsedTrendDataPath = OpenFileDialogForTrendData.FileName
 
-            LoadData(m_LastUsedTrendDataPath)
+            Dim LoadMessage As String = LoadData(m_LastUsedTrendDataPath)
+            If LoadMessage <> "Success" Then
+                MessageBox.Show(LoadMessage, "Cannot load trend data file", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
 
         End If
 
@@ -191,7 +194,8 @@ Partial Public Class OPCTrendControl
                         End If
                     Next
                 Catch ex As System.Exception
-
+                    ' A part-written file is reported as not saved.
+                    Throw
                 End Try
             End SyncLock
 
@@ -240,6 +244,7 @@ Partial Public Class OPCTrendControl
         Try
             f = New FileStream(FilePath, FileMode.Open)
             Dim bf As New BinaryFormatter()
+            bf.Binder = New TrendDataFileBinder()
 
             Dim iFileversion As Integer
             iFileversion = CInt(bf.Deserialize(f))
@@ -568,6 +573,29 @@ Partial Public Class OPCTrendControl
         Return "Success"
 
     End Function
+
+    ''' <summary>
+    ''' Lets LoadData build only the types SaveData writes: pens with their colours and enums, the
+    ''' legend value lists and plain values. Any other type in a file ends the load with an error.
+    ''' </summary>
+    Private Class TrendDataFileBinder
+        Inherits SerializationBinder
+
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Select Case typeName
+                Case GetType(ClassPen).FullName
+                    Return GetType(ClassPen)
+                Case GetType(Color).FullName
+                    Return GetType(Color)
+                Case GetType(ArrayList).FullName
+                    Return GetType(ArrayList)
+            End Select
+            ' The pen's enums, and plain values: numbers, Boolean, Char, String, Date and Decimal.
+            Dim known As Type = If(GetType(ClassPen).Assembly.GetType(typeName), GetType(Object).Assembly.GetType(typeName))
+            If known IsNot Nothing AndAlso ((known.IsEnum AndAlso known.DeclaringType Is GetType(ClassPen)) OrElse known.IsPrimitive OrElse known Is GetType(String) OrElse known Is GetType(Date) OrElse known Is GetType(Decimal)) Then Return known
+            Throw New SerializationException("A trend data file does not hold the type " & typeName)
+        End Function
+    End Class
 
     Private Sub ToolStripButtonDataCursor2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButtonDataCursor2.Click
         SetDataCursorMode2()

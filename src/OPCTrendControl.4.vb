@@ -550,11 +550,12 @@ Partial Public Class OPCTrendControl
         Dim pendingOPCSystems As ClassPendingGetOPCSystemsAsync
 
         Dim NeedToCheckPendingAgain As Boolean = True
+        Dim FirstIndexToCheck As Integer = 0
 
         While NeedToCheckPendingAgain
             NeedToCheckPendingAgain = False
 
-            For j = 0 To Me.colPendingOPCSystems.Count - 1
+            For j = FirstIndexToCheck To Me.colPendingOPCSystems.Count - 1
                 pendingOPCSystems = Me.colPendingOPCSystems.GetByIndex(j)
                 If Not pendingOPCSystems Is Nothing Then
                     pendingOPCSystems.NumberOfCountsWaiting += 1
@@ -642,8 +643,10 @@ Partial Public Class OPCTrendControl
                         End If
                         ' RemoveAt shifts the later entries down and changes Count, so the For
                         ' loop cannot go on with its old bounds; it exits and the While loop scans
-                        ' again from index 0 until a full pass removes nothing.
+                        ' again from the entry that took this place, so no entry is counted twice,
+                        ' until a full pass removes nothing.
                         Me.colPendingOPCSystems.RemoveAt(j)
+                        FirstIndexToCheck = j
                         NeedToCheckPendingAgain = True
                         Exit For
                     End If
@@ -651,6 +654,7 @@ Partial Public Class OPCTrendControl
                     ' Nothing entries are also removed, and the scan restarts for the same
                     ' index-shift reason.
                     Me.colPendingOPCSystems.RemoveAt(j)
+                    FirstIndexToCheck = j
                     NeedToCheckPendingAgain = True
                     Exit For
                 End If

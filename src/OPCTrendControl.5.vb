@@ -567,8 +567,8 @@ Partial Public Class OPCTrendControl
             Loop
         End If
 
-        ' Unlike InitChart, the X axis here is always anchored at the current time, whatever the
-        ' mode.
+        ' The current time is passed; in history and load-trend modes ChartSetupXAxis uses the
+        ' stored end time instead.
         ChartSetupXAxis(Now(), False)
         ChartSetupLegend(False)
         ChartSetupCustomAxis(False)

@@ -202,9 +202,9 @@ Partial Public Class OPCTrendControl
                     ' does not stop the remaining pens from being set up.
                     Try
                         If CurrentPen.LegendValueFormat = "" Then
-                            NewSeries.Values.ValueFormatter.FormatValue("0")
+                            NewSeries.Values.ValueFormatter = New NNumericValueFormatter("0")
                         Else
-                            NewSeries.Values.ValueFormatter.FormatValue(CurrentPen.LegendValueFormat)
+                            NewSeries.Values.ValueFormatter = New NNumericValueFormatter(CurrentPen.LegendValueFormat)
                         End If
                     Catch ex As Exception
                     End Try
@@ -561,8 +561,8 @@ Partial Public Class OPCTrendControl
 
         'setup chart margins (dock panel)
         'make sure values are in range
-        If (100 - MarginRight - MarginLeft) < MarginLeft Then MarginLeft = 100 - MarginRight - MarginLeft
-        If (100 - MarginBottom - MarginTop) < MarginTop Then MarginTop = 100 - MarginBottom - MarginTop
+        If MarginLeft + ChartWidth > 100 Then MarginLeft = CInt(100 - ChartWidth)
+        If MarginTop + ChartHeight > 100 Then MarginTop = CInt(100 - ChartHeight)
 
         'chart size and location
         m_Chart.Location = New NPointL(New NLength(CSng(MarginLeft), NRelativeUnit.ParentPercentage), New NLength(CSng(MarginTop), NRelativeUnit.ParentPercentage))

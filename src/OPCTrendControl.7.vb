@@ -46,9 +46,9 @@ Partial Public Class OPCTrendControl
         ' make sure low limit is lower than high limit
         RangeHigh = CDbl(m_ChartParameters.YAxis.RangeHigh)
         RangeLow = CDbl(m_ChartParameters.YAxis.RangeLow)
-        ' Only an inverted range is corrected, e.g. low 100, high 50 gives high 100.01. Equal
-        ' limits are kept, so the range is zero and CustomStep below becomes 0.
-        If RangeHigh < RangeLow Then RangeHigh = RangeLow + 0.01
+        ' An inverted or empty range is corrected, e.g. low 100 and high 50 or 100 give high
+        ' 100.01, so the range and CustomStep below are never 0.
+        If RangeHigh <= RangeLow Then RangeHigh = RangeLow + 0.01
         If m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.AutoScale Then
             m_linearScaleYAxis.MajorTickMode = MajorTickMode.AutoMaxCount
             ' N intervals need N + 1 tick marks, e.g. 4 intervals give 5 ticks at 0, 25, 50, 75

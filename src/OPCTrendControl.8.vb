@@ -247,9 +247,9 @@ Partial Public Class OPCTrendControl
                     YAxisMax = Pen.YAxisRangeHigh
                     YAxisMin = Pen.YAxisRangeLow
 
-                    ' Only a reversed range is replaced, e.g. high 5 and low 10 become 10 to
-                    ' 10.01; equal limits pass unchanged.
-                    If YAxisMax < YAxisMin Then
+                    ' A reversed or empty range is replaced, e.g. high 5 or 10 and low 10 become
+                    ' 10 to 10.01, so the step below is never 0.
+                    If YAxisMax <= YAxisMin Then
                         YAxisMax = YAxisMin + 0.01
                     End If
 

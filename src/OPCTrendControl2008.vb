@@ -153,8 +153,8 @@ Partial Public Class OPCTrendControl
                     Else
                         ' Without full history, the sample count comes from the time frame and the
                         ' sample rate, both in seconds. Example: 3600 s at 5 s per sample gives
-                        ' 720.
-                        INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * (m_HistoryTimeFrame / m_HistorySampleRate))
+                        ' 720. Full history with a single sample has no rate, and that sample is index 0.
+                        INT_DEFAULT_LOOKUP = If(m_ReturnFullHistorySelected, 0, CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * (m_HistoryTimeFrame / m_HistorySampleRate)))
                     End If
 
                 ElseIf m_InLoadTrendDataMode Then
@@ -190,7 +190,7 @@ Partial Public Class OPCTrendControl
                             INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * m_InLoadTrendDataReturnFullHistorySampleCount)
                         End If
                     Else
-                        INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate))
+                        INT_DEFAULT_LOOKUP = If(m_InLoadTrendDataReturnFullHistory, 0, CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)))
                     End If
 
                 Else
@@ -234,7 +234,7 @@ Partial Public Class OPCTrendControl
                             INT_DEFAULT_LOOKUP = CInt(iPercent * m_ReturnFullHistorySampleCount)
                         End If
                     Else
-                        INT_DEFAULT_LOOKUP = CInt(iPercent * (m_HistoryTimeFrame / m_HistorySampleRate))
+                        INT_DEFAULT_LOOKUP = If(m_ReturnFullHistorySelected, 0, CInt(iPercent * (m_HistoryTimeFrame / m_HistorySampleRate)))
                     End If
 
                 ElseIf m_InLoadTrendDataMode Then
@@ -269,7 +269,7 @@ Partial Public Class OPCTrendControl
                             INT_DEFAULT_LOOKUP = CInt(iPercent * m_InLoadTrendDataReturnFullHistorySampleCount)
                         End If
                     Else
-                        INT_DEFAULT_LOOKUP = CInt(iPercent * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate))
+                        INT_DEFAULT_LOOKUP = If(m_InLoadTrendDataReturnFullHistory, 0, CInt(iPercent * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)))
                     End If
 
                 Else

@@ -13,6 +13,7 @@ Public Class ConfigurationTests
         parameters.ChartRates.SampleRate = 2
         parameters.ChartRates.TimeFrame = 120
         parameters.YAxis.RangeHigh = 250
+        parameters.YAxis.StackedChartMarginPct = 12
         parameters.XAxis.DateTimeFormat = "HH:mm"
 
         Dim stream As New MemoryStream()
@@ -28,6 +29,7 @@ Public Class ConfigurationTests
         Assert.Equal(2.0, loaded.ChartRates.SampleRate)
         Assert.Equal(120.0, loaded.ChartRates.TimeFrame)
         Assert.Equal(250.0, loaded.YAxis.RangeHigh)
+        Assert.Equal(12.0, loaded.YAxis.StackedChartMarginPct)
         Assert.Equal("HH:mm", loaded.XAxis.DateTimeFormat)
     End Sub
 

@@ -197,6 +197,15 @@ Public Class HistoryTests
                 Assert.Equal(start.AddSeconds(5 + 10 * i), pts(i).Key)
                 Assert.Equal(Simulated("Area1.Level.Value", pts(i).Key), CDbl(pts(i).Value), 6)
             Next
+
+            ' A period holding a single logged row: the data cursor shows that row.
+            Dim row As Date = pts(11).Key
+            AnswerHistoryDates(row.AddSeconds(-3), row.AddSeconds(3), fullHistory:=True)
+            h.Trend.ToolStripButtonHistory.PerformClick()
+            Assert.True(Harness.PumpUntil(Function() h.Series(0).Values.Count = 1, 10))
+            h.Trend.ShowDataCursor()
+            h.Trend.MoveDataCursorToSpecificDateAndTime(row)
+            Assert.Equal(Date.FromOADate(CDbl(h.Series(0).XValues(0))).ToString(h.Trend.XAxis.DateTimeFormat), h.LegendTexts(0))
         End Using
     End Sub
 

@@ -45,6 +45,21 @@ Public Class LiveTests
             Assert.True(Now.Subtract(Date.FromOADate(last)).TotalSeconds < 3)
             Assert.True(h.Trend.LabelLicenseMode.Visible)
             Assert.Equal("localhost Demo Mode", h.Trend.LabelLicenseMode.Text)
+
+            ' A packet cut short before the last pen's newest value: that sample is plotted as missing,
+            ' not with the value of the one before. The poll timer is held so no other packet comes between.
+            h.Trend.TimerWatchdog.Enabled = False
+            Threading.Thread.Sleep(300)
+            Dim packet As Object() = CType(Harness.Service.SyncGetChartData("L" & CStr(h.Field("m_InstanceGUID")), 1, 60)(2), Object())
+            ReDim Preserve packet(packet.Length - 3)
+            h.Trend.UpdateValues(packet, "localhost")
+            GetType(OPCTrendControl.OPCTrendControl).GetMethod("UpdateTrend", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(h.Trend, Nothing)
+            h.Trend.TimerWatchdog.Enabled = True
+            Dim level As NLineSeries = h.Series(1)
+            Assert.Equal(61, level.Values.Count)
+            Assert.IsType(Of DBNull)(level.Values(60))
+            Assert.IsType(Of Double)(level.Values(59))
+            Assert.IsType(Of Double)(h.Series(0).Values(60))
         End Using
     End Sub
 
@@ -52,6 +67,9 @@ Public Class LiveTests
     Public Sub TheNodeFailureLabelShowsWhileTheServiceIsAwayAndGoesWhenItIsBack()
         Using h As New Harness(Tags, AddressOf Rates)
             Assert.True(h.WaitForData())
+            ' The label is shown and hidden on the control's own thread only.
+            Dim offThread As Boolean = False
+            AddHandler h.Trend.LabelNodeFailure.VisibleChanged, Sub() offThread = offThread Or h.Trend.InvokeRequired
             Try
                 Dim stopped As Date = Now
                 TagServer.Stop()
@@ -64,6 +82,7 @@ Public Class LiveTests
             End Try
             Dim back As Date = Now
             Assert.True(Harness.PumpUntil(Function() Not h.Trend.LabelNodeFailure.Visible AndAlso LastTime(h) > back, 15))
+            Assert.False(offThread)
         End Using
     End Sub
 

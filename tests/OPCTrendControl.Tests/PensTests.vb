@@ -21,21 +21,35 @@ Public Class PensTests
         form.TreeViewTags.SelectedNode = node
     End Sub
 
+    ''' <summary>Also: the pens handed to the form again stay its pens, and a group with no trend points expands to nothing.</summary>
     <Fact>
     Public Sub ModifyPensAddsATrendPointThatTrendsLiveAndIsSaved()
+        Dim root As Xml.XmlElement = Harness.Service.Data.Doc.DocumentElement
+        Dim emptyGroup As Xml.XmlElement = root.OwnerDocument.CreateElement("group")
+        emptyGroup.SetAttribute("name", "Area3")
+        root.AppendChild(emptyGroup)
         Using h As New Harness({"Area1.Pump.Flow.Value"})
             Assert.True(h.WaitForData())
             Dim finalTag As String = Nothing
+            Dim expandError As Exception = Nothing
             Harness.OnDialog(Of FormBrowseTrendPoints)(
                 Sub(f)
+                    f.Pens = f.Pens
                     f.TreeViewServices.SelectedNode = Child(f.TreeViewServices.Nodes, "Local")
+                    Try
+                        Child(f.TreeViewTags.Nodes, "Area3").Expand()
+                    Catch ex As Exception
+                        expandError = ex
+                    End Try
                     Pick(f, "Area2", "Temperature", "Value")
                     finalTag = f.TextBoxFinalTag.Text
                     f.ButtonAddTrendPoint.PerformClick()
                     f.ButtonOK.PerformClick()
                 End Sub)
             h.Trend.MenuItemAddTrendPoints.PerformClick()
+            root.RemoveChild(emptyGroup)
 
+            Assert.Null(expandError)
             Assert.Equal("Area2.Temperature.Value", finalTag)
             Assert.Equal({"Area1.Pump.Flow.Value", "Area2.Temperature.Value"}, h.Trend.Pens.Select(Function(p) p.TagPath).ToArray())
             Assert.Equal("Oven temperature", h.Trend.Pens(1).Description)
@@ -83,7 +97,8 @@ Public Class PensTests
                                Sub(t)
                                    t.Pens(0).Gain = 2
                                    t.Pens(0).Description = "Flow"
-                                   t.Pens(1).LineBorderColor = Drawing.Color.Red
+                                   t.Pens(1).LineBorderColor = Drawing.Color.FromArgb(200, 30, 40)
+                                   t.Pens(1).LegendValueFormat = "0.0"
                                End Sub)
             Dim before As ClassPen() = h.Trend.Pens
             Dim seen As New List(Of String)
@@ -92,6 +107,10 @@ Public Class PensTests
                 Sub(f)
                     Harness.AnswerFileDialog(csv)
                     f.MenuItemMainCSVExport.PerformClick()
+                    ' A blank line between the pen rows, as an editor may leave one.
+                    Dim lines As List(Of String) = File.ReadAllLines(csv).ToList()
+                    lines.Insert(2, "")
+                    File.WriteAllLines(csv, lines)
                     f.MenuItemDeleteAllTags.PerformClick()
                     seen = Harness.CloseMessageBox()
                     f.MenuItemMainCSVExport.PerformClick()
@@ -105,8 +124,8 @@ Public Class PensTests
             Assert.Equal({"Cannot Export Pens: OK"}, seen)
             Assert.Equal({"Area1.Pump.Flow.Value", "Area1.Level.Value"}, afterImport)
             Dim after As ClassPen() = h.Trend.Pens
-            Assert.Equal(before.Select(Function(p) p.TagPath & "|" & p.Description & "|" & p.Gain & "|" & p.LineBorderColor.ToArgb() & "|" & p.TrendOrder),
-                         after.Select(Function(p) p.TagPath & "|" & p.Description & "|" & p.Gain & "|" & p.LineBorderColor.ToArgb() & "|" & p.TrendOrder))
+            Assert.Equal(before.Select(Function(p) p.TagPath & "|" & p.Description & "|" & p.Gain & "|" & p.LineBorderColor.ToArgb() & "|" & p.TrendOrder & "|" & p.LegendValueFormat),
+                         after.Select(Function(p) p.TagPath & "|" & p.Description & "|" & p.Gain & "|" & p.LineBorderColor.ToArgb() & "|" & p.TrendOrder & "|" & p.LegendValueFormat))
         End Using
         File.Delete(csv)
     End Sub

@@ -94,6 +94,28 @@ Public Class SettingsTests
         End Using
     End Sub
 
+    ''' <summary>Margins place and size the chart as set, and equal Y limits (chart and pen) still give a range and a step.</summary>
+    <Fact>
+    Public Sub MarginsAndEqualYAxisLimitsAreAppliedAsTheyAreSet()
+        Using h As New Harness({"Area1.Pump.Flow.Value"},
+                               Sub(t)
+                                   t.ChartMargins.Left = 50
+                                   t.ChartMargins.Right = 10
+                                   t.YAxis.RangeHigh = 50
+                                   t.YAxis.RangeLow = 50
+                                   t.Pens(0).YAxisRangeHigh = 20
+                                   t.Pens(0).YAxisRangeLow = 20
+                               End Sub)
+            Assert.Equal(50.0F, h.Chart.Location.X.Value)
+            Assert.Equal(40.0F, h.Chart.Size.Width.Value)
+            Dim y As NAxis = h.Chart.Axis(StandardAxis.PrimaryY)
+            Assert.True(y.ViewRange.End > y.ViewRange.Begin)
+            Assert.True(CType(y.ScaleConfigurator, NLinearScaleConfigurator).CustomStep > 0)
+            Dim penAxis As NAxis = h.Chart.Axis(h.Trend.Pens(0).CustomAxisId)
+            Assert.True(penAxis.ViewRange.End > penAxis.ViewRange.Begin)
+        End Using
+    End Sub
+
     ''' <summary>Save Data / Load Data button visibility and the Modify Pens menu setting (the two mended settings).</summary>
     <Fact>
     Public Sub SaveLoadButtonsAndModifyPensMenuFollowTheirSettings()
