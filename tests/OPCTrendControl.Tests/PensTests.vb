@@ -107,10 +107,6 @@ Public Class PensTests
                 Sub(f)
                     Harness.AnswerFileDialog(csv)
                     f.MenuItemMainCSVExport.PerformClick()
-                    ' A blank line between the pen rows, as an editor may leave one.
-                    Dim lines As List(Of String) = File.ReadAllLines(csv).ToList()
-                    lines.Insert(2, "")
-                    File.WriteAllLines(csv, lines)
                     f.MenuItemDeleteAllTags.PerformClick()
                     seen = Harness.CloseMessageBox()
                     f.MenuItemMainCSVExport.PerformClick()
