@@ -78,7 +78,7 @@ Partial Public Class OPCTrendControl
 
         ' The legend table lock is held for the whole pass. The queue lock is taken inside it, so
         ' the lock order is legend table first, then queue.
-        SyncLock m_DataValuesForLegendHastable.SyncRoot
+        SyncLock m_DataValuesForLegendHashtable.SyncRoot
 
             Try
                 ' The first 3 x SampleCounterMax entries after DataStartIndex are skipped in live
@@ -627,7 +627,7 @@ Partial Public Class OPCTrendControl
 
                                 ' Pen indexes in the node are 1-based and 0 means no pen. Only
                                 ' pens with a legend value list are plotted.
-                                If TrendDataPenIndex > 0 AndAlso m_DataValuesForLegendHastable.Contains(TrendDataPenIndex - 1) Then
+                                If TrendDataPenIndex > 0 AndAlso m_DataValuesForLegendHashtable.Contains(TrendDataPenIndex - 1) Then
                                     TempPen = CType(m_ChartParameters.Pens(TrendDataPenIndex - 1), ClassPen)
 
                                     ' When the pen is Nothing, Gain and Offset keep the values
@@ -638,7 +638,7 @@ Partial Public Class OPCTrendControl
                                     End If
 
                                     ChartSeries = CType(m_Chart.Series(TrendDataPenIndex - 1), NLineSeries)
-                                    DataValuesForLegend = CType(m_DataValuesForLegendHastable(TrendDataPenIndex - 1), ArrayList)
+                                    DataValuesForLegend = CType(m_DataValuesForLegendHashtable(TrendDataPenIndex - 1), ArrayList)
 
                                     If Not ChartSeries Is Nothing Then
 
@@ -1088,7 +1088,7 @@ Partial Public Class OPCTrendControl
             Catch ex As Exception
             End Try
 
-        End SyncLock ' SyncLock m_DataValuesForLegendHastable.SyncRoot
+        End SyncLock ' SyncLock m_DataValuesForLegendHashtable.SyncRoot
 
         ' refresh the chart if the update rate has elapsed or new data was added
         If m_UpdateTrendRefreshNeeded Then

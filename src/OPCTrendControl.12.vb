@@ -389,19 +389,19 @@ Partial Public Class OPCTrendControl
         Next
 
         Try
-            SyncLock m_DataValuesForLegendHastable.SyncRoot
+            SyncLock m_DataValuesForLegendHashtable.SyncRoot
                 If m_Chart.Series.Count > 0 Then
                     For i = 0 To rowCount - 1
                         seriesIndex = 0
-                        For loopIndex = 0 To m_DataValuesForLegendHastable.Count - 1
+                        For loopIndex = 0 To m_DataValuesForLegendHashtable.Count - 1
                             If loopIndex = 0 Then
                                 s = CType(m_Chart.Series(0), NLineSeries)
                                 valTime = CType(CType(s, NXYScatterSeries).XValues(i), Double)
                                 newDateTime = DateTime.FromOADate(valTime)
                                 values(seriesIndex) = newDateTime
                             End If
-                            If m_DataValuesForLegendHastable.Contains(loopIndex) Then
-                                dataSteamContainerItems = CType(m_DataValuesForLegendHastable.Item(loopIndex), ArrayList)
+                            If m_DataValuesForLegendHashtable.Contains(loopIndex) Then
+                                dataSteamContainerItems = CType(m_DataValuesForLegendHashtable.Item(loopIndex), ArrayList)
                                 If dataSteamContainerItems.Count > i Then
                                     values(seriesIndex + 1) = dataSteamContainerItems.Item(i)
                                 Else

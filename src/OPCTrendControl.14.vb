@@ -490,7 +490,7 @@ Partial Public Class OPCTrendControl
                     End If
                     ' Holding SyncRoot across all pens of the node serializes these reads with any
                     ' code that locks the same root while changing the table.
-                    SyncLock m_DataValuesForLegendHastable.SyncRoot
+                    SyncLock m_DataValuesForLegendHashtable.SyncRoot
                         For i = 0 To PenIndexesCount - 1
                             If m_InHistoryMode Then
                                 PenIndex = HistoryNetworkNodeInfo.PenIndexes(i)
@@ -509,8 +509,8 @@ Partial Public Class OPCTrendControl
                                 ' A question mark is shown unless the pen has a non-Nothing value
                                 ' at exactly this sample index.
                                 MustShowQuestionMark = True
-                                If m_DataValuesForLegendHastable.Contains(PenIndex - 1) Then
-                                    TemplateTreeNodeArrayAsVariant = m_DataValuesForLegendHastable(PenIndex - 1)
+                                If m_DataValuesForLegendHashtable.Contains(PenIndex - 1) Then
+                                    TemplateTreeNodeArrayAsVariant = m_DataValuesForLegendHashtable(PenIndex - 1)
                                     If LineDataSample < CType(TemplateTreeNodeArrayAsVariant, ArrayList).Count Then
                                         MissingData = CType(TemplateTreeNodeArrayAsVariant, ArrayList).Item(LineDataSample)
                                         If MissingData IsNot Nothing Then

@@ -442,10 +442,10 @@ Partial Public Class OPCTrendControl
 
 			' The lists are emptied in place under SyncRoot, so their keys remain and code that
 			' locks the same root never sees a half-cleared table.
-			SyncLock (m_DataValuesForLegendHastable.SyncRoot)
+			SyncLock (m_DataValuesForLegendHashtable.SyncRoot)
 				Dim valueArray As ArrayList
 
-				For Each valueArray In m_DataValuesForLegendHastable.Values
+				For Each valueArray In m_DataValuesForLegendHashtable.Values
 					valueArray.Clear()
 				Next
 
@@ -502,10 +502,10 @@ Partial Public Class OPCTrendControl
 			End If
 		Next serie
 
-		SyncLock (m_DataValuesForLegendHastable.SyncRoot)
+		SyncLock (m_DataValuesForLegendHashtable.SyncRoot)
 			Dim valueArray As ArrayList
 
-			For Each valueArray In m_DataValuesForLegendHastable.Values
+			For Each valueArray In m_DataValuesForLegendHashtable.Values
 				valueArray.Clear()
 			Next
 		End SyncLock

@@ -187,8 +187,8 @@ Partial Public Class OPCTrendControl
             End If
         Next
         'Clears the data for the valus label columns in the data grid
-        SyncLock m_DataValuesForLegendHastable.SyncRoot
-            For Each peListOfStringsClear As ArrayList In m_DataValuesForLegendHastable.Values
+        SyncLock m_DataValuesForLegendHashtable.SyncRoot
+            For Each peListOfStringsClear As ArrayList In m_DataValuesForLegendHashtable.Values
                 peListOfStringsClear.Clear()
             Next
         End SyncLock
@@ -356,8 +356,8 @@ Partial Public Class OPCTrendControl
             End If
         Next
         'Clears the data for the valus label columns in the data grid
-        SyncLock m_DataValuesForLegendHastable.SyncRoot
-            For Each peListOfStringsClear As ArrayList In m_DataValuesForLegendHastable.Values
+        SyncLock m_DataValuesForLegendHashtable.SyncRoot
+            For Each peListOfStringsClear As ArrayList In m_DataValuesForLegendHashtable.Values
                 peListOfStringsClear.Clear()
             Next
         End SyncLock

@@ -182,13 +182,13 @@ Partial Public Class OPCTrendControl
             End If
             bf.Serialize(f, X)
 
-            bf.Serialize(f, m_DataValuesForLegendHastable.Count)
-            SyncLock m_DataValuesForLegendHastable.SyncRoot
+            bf.Serialize(f, m_DataValuesForLegendHashtable.Count)
+            SyncLock m_DataValuesForLegendHashtable.SyncRoot
                 Try
 
-                    For i = 0 To m_DataValuesForLegendHastable.Count - 1
-                        If m_DataValuesForLegendHastable.Contains(i) Then
-                            vArray = DirectCast(m_DataValuesForLegendHastable.Item(i), ArrayList)
+                    For i = 0 To m_DataValuesForLegendHashtable.Count - 1
+                        If m_DataValuesForLegendHashtable.Contains(i) Then
+                            vArray = DirectCast(m_DataValuesForLegendHashtable.Item(i), ArrayList)
                             bf.Serialize(f, i)
                             bf.Serialize(f, vArray)
                         End If
@@ -282,13 +282,13 @@ Partial Public Class OPCTrendControl
                 X = CType(bf.Deserialize(f), Double())
                 Dim iTotalDataValues As Integer = CInt(bf.Deserialize(f))
 
-                SyncLock m_DataValuesForLegendHastable.SyncRoot
-                    m_DataValuesForLegendHastable.Clear()
+                SyncLock m_DataValuesForLegendHashtable.SyncRoot
+                    m_DataValuesForLegendHashtable.Clear()
                     If iTotalDataValues > 0 Then
                         For i = 0 To iTotalDataValues - 1
                             Dim hashtable_index As Integer = CInt(bf.Deserialize(f))
                             vArray = CType(bf.Deserialize(f), ArrayList)
-                            m_DataValuesForLegendHastable.Add(hashtable_index, vArray)
+                            m_DataValuesForLegendHashtable.Add(hashtable_index, vArray)
                         Next
                     End If
                 End SyncLock
@@ -358,7 +358,7 @@ Partial Public Class OPCTrendControl
                 'I represent what things will look like when in a paging view
                 bPageSet = False
 
-                SyncLock m_DataValuesForLegendHastable.SyncRoot
+                SyncLock m_DataValuesForLegendHashtable.SyncRoot
                     Try
                         If Not m_dataCursorMode And Not m_dataCursorMode2 Then
 
@@ -431,11 +431,11 @@ Partial Public Class OPCTrendControl
                                 If iPenIndex > 0 Then
                                     iHashtable_PenIndex = iPenIndex - 1
 
-                                    If m_DataValuesForLegendHastable.Contains(iHashtable_PenIndex) Then
+                                    If m_DataValuesForLegendHashtable.Contains(iHashtable_PenIndex) Then
                                         pen = m_LoadTrendDataPens(iHashtable_PenIndex)
 
                                         nls = DirectCast(m_Chart.Series(iHashtable_PenIndex), NLineSeries)
-                                        vDataArray = DirectCast(m_DataValuesForLegendHastable.Item(iHashtable_PenIndex), ArrayList)
+                                        vDataArray = DirectCast(m_DataValuesForLegendHashtable.Item(iHashtable_PenIndex), ArrayList)
 
                                         iHashtable_PenIndexCount = vDataArray.Count
 

@@ -81,7 +81,7 @@ Partial Public Class OPCTrendControl
         ' centuries back.
         m_LastWatchDogDateTime = Now
         m_InTimerWatchdog_Tick = False
-        m_DataValuesForLegendHastable = New System.Collections.Hashtable()
+        m_DataValuesForLegendHashtable = New System.Collections.Hashtable()
         m_PrevNotLicensed = False
         m_PrevDemoMode = False
         m_DataTable = New System.Data.DataTable("TrendData")
@@ -158,7 +158,7 @@ Partial Public Class OPCTrendControl
         m_ReturnFullHistorySampleCount = 0
         m_LastWatchDogDateTime = Now
         m_InTimerWatchdog_Tick = False
-        m_DataValuesForLegendHastable = New System.Collections.Hashtable()
+        m_DataValuesForLegendHashtable = New System.Collections.Hashtable()
         m_PrevNotLicensed = False
         m_PrevDemoMode = False
         m_DataTable = New System.Data.DataTable("TrendData")

@@ -14,7 +14,7 @@ Partial Public Class OPCTrendControl
     'user defined classes
 
     'chart defines
-    'hastable for legend values
+    'hashtable for legend values
 
 #Region "Chart setup"
 
@@ -37,12 +37,12 @@ Partial Public Class OPCTrendControl
             PenCount = m_ChartParameters.Pens.GetLength(0)
         End If
 
-        'reset values array list hastable
-        SyncLock m_DataValuesForLegendHastable.SyncRoot
+        'reset values array list hashtable
+        SyncLock m_DataValuesForLegendHashtable.SyncRoot
             ' The map is cleared and refilled under the lock, so code locking the same SyncRoot
             ' never sees a partial key set. Keys are zero-based pen indexes, matching series
             ' indexes.
-            m_DataValuesForLegendHastable.Clear()
+            m_DataValuesForLegendHashtable.Clear()
 
             ' The hidden dummy series keeps Series(0) in existence when no pens are set up,
             ' because ChartSetupPenFakeData reads Series(0) whenever the configured pen list is
@@ -50,7 +50,7 @@ Partial Public Class OPCTrendControl
             If PenCount < 1 Then
                 'add dummy pen
 
-                m_DataValuesForLegendHastable.Add(0, New ArrayList())
+                m_DataValuesForLegendHashtable.Add(0, New ArrayList())
 
                 Dim NewSeries As NLineSeries = m_Chart.Series.Add(SeriesType.Line)
                 NewSeries.Name = "OPC Trend Pen"
@@ -83,8 +83,8 @@ Partial Public Class OPCTrendControl
                         CurrentPen = m_ChartParameters.Pens(PenIndex - 1)
                     End If
 
-                    'add to legend hastable
-                    m_DataValuesForLegendHastable.Add(PenIndex - 1, New ArrayList())
+                    'add to legend hashtable
+                    m_DataValuesForLegendHashtable.Add(PenIndex - 1, New ArrayList())
 
                     Dim NewSeries As NLineSeries = m_Chart.Series.Add(SeriesType.Line)
 
@@ -365,10 +365,10 @@ Partial Public Class OPCTrendControl
             NewSeries.XValues.Clear()
         Next PenIndex
 
-        'clear data from legend hastable and arrays
-        SyncLock m_DataValuesForLegendHastable.SyncRoot
+        'clear data from legend hashtable and arrays
+        SyncLock m_DataValuesForLegendHashtable.SyncRoot
             Dim CurrentArrayList As ArrayList
-            For Each CurrentArrayList In m_DataValuesForLegendHastable.Values
+            For Each CurrentArrayList In m_DataValuesForLegendHashtable.Values
                 CurrentArrayList.Clear()
             Next
         End SyncLock

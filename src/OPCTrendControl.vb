@@ -167,7 +167,7 @@ Partial Public Class OPCTrendControl
     Private m_InTimerWatchdog_Tick As Boolean
 
     'Data values for virtual cursors
-    Private m_DataValuesForLegendHastable As Hashtable
+    Private m_DataValuesForLegendHashtable As Hashtable
 
     Private m_PrevNotLicensed As Boolean
     Private m_PrevDemoMode As Boolean

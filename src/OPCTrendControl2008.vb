@@ -493,7 +493,7 @@ Partial Public Class OPCTrendControl
                         ' The lock is held across all pens of this entry. A writer that locks the
                         ' same SyncRoot cannot change a value list between the Count check and the
                         ' read.
-                        SyncLock m_DataValuesForLegendHastable.SyncRoot
+                        SyncLock m_DataValuesForLegendHashtable.SyncRoot
                             For i = 0 To iMaxPenIndexes - 1
                                 Dim iPenIndex As Integer 'Save time by temporary storing this value
                                 If m_InHistoryMode Then
@@ -516,9 +516,9 @@ Partial Public Class OPCTrendControl
                                     ' Keys are boxed Integers, and Hashtable matches keys with
                                     ' Equals. A value list stored under a key of another numeric
                                     ' type, such as a Long, is not found, and the pen shows "?".
-                                    If m_DataValuesForLegendHastable.Contains(CObj(iPenIndex - 1)) Then
+                                    If m_DataValuesForLegendHashtable.Contains(CObj(iPenIndex - 1)) Then
 
-                                        alValues = DirectCast(m_DataValuesForLegendHastable.Item(CObj(iPenIndex - 1)), ArrayList)
+                                        alValues = DirectCast(m_DataValuesForLegendHashtable.Item(CObj(iPenIndex - 1)), ArrayList)
                                         ' The Array List start at element 0
                                         If INT_DEFAULT_LOOKUP < alValues.Count Then
                                             PassedValueDim = alValues.Item(INT_DEFAULT_LOOKUP)
