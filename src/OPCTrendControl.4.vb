@@ -428,18 +428,18 @@ Partial Public Class OPCTrendControl
     ''' </summary>
     Private Sub RefreshAllChartData(ByVal FullRefresh As Boolean)
 
-        Dim networkNodeExcludeList As New ArrayList
+        Dim distinctNetworkNodes As New ArrayList
         Dim pen As ClassPen
         Dim networknode As String
 
         For Each pen In Me.m_ChartParameters.Pens
             networknode = pen.NetworkNode
-            If Not networkNodeExcludeList.Contains(networknode) AndAlso networknode <> "" Then
-                networkNodeExcludeList.Add(networknode)
+            If Not distinctNetworkNodes.Contains(networknode) AndAlso networknode <> "" Then
+                distinctNetworkNodes.Add(networknode)
             End If
         Next
 
-        For Each networknode In networkNodeExcludeList
+        For Each networknode In distinctNetworkNodes
             GetOPCSystemsServiceAsync(networknode, FullRefresh)
         Next
 
@@ -447,7 +447,6 @@ Partial Public Class OPCTrendControl
 
     Private Sub RefreshAllChartDataFromNetworkNode(ByVal NetworkNode As String, ByVal FullRefresh As Boolean, ByVal ImmediateRefresh As Boolean)
         If NetworkNode = "" Then Exit Sub
-        Dim nodeinfo As ClassNetworkNodeInfo = Me.colNetworkNodeInfo.Item(NetworkNode)
         GetOPCSystemsServiceAsync(NetworkNode, FullRefresh)
     End Sub
 

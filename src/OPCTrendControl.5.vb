@@ -22,9 +22,9 @@ Partial Public Class OPCTrendControl
     'channel and gets an interface
     Private Function GetOPCSystemsService(ByVal NetworkNode As String, ByVal RefreshExistingConnection As Boolean) As Boolean
 
-        ' fSuccess is set True when a step fails, so the function returns True only when the node
+        ' fFailed is set True when a step fails, so the function returns True only when the node
         ' is connected.
-        Dim fSuccess As Boolean = False
+        Dim fFailed As Boolean = False
         Dim objOPCSystems As OPCSystemsInterface.IOPCSystems
         'If the passed NetworkNode parameter is empty then set it to "localhost" so we will be setting up with the local machine
         If NetworkNode = "" Then NetworkNode = "localhost"
@@ -52,12 +52,12 @@ Partial Public Class OPCTrendControl
                     Me.m_SyncOPCSystemsVersion = objOPCSystems.GetVersion()
                 Catch ex As Exception
                     'we failed to read VERSION property
-                    fSuccess = True
+                    fFailed = True
                 End Try
 
                 ' The proxy is cached only after GetVersion succeeds, so a failed connection never
                 ' leaves an entry behind.
-                If Not (objOPCSystems Is Nothing) And fSuccess = False Then
+                If Not (objOPCSystems Is Nothing) And fFailed = False Then
                     colOPCSystems.Add(NetworkNode, objOPCSystems)
 
                     Dim EventIDString As String
@@ -87,7 +87,7 @@ Partial Public Class OPCTrendControl
                 End If
 
             Catch ex As Exception
-                fSuccess = True
+                fFailed = True
             End Try
 
         Else
@@ -97,12 +97,12 @@ Partial Public Class OPCTrendControl
                 ' forces the reconnect below even when RefreshExistingConnection is False.
                 m_SyncOPCSystemsVersion = objOPCSystems.GetVersion
             Catch ex As Exception
-                fSuccess = True
+                fFailed = True
             End Try
 
-            If RefreshExistingConnection Or fSuccess Then
+            If RefreshExistingConnection Or fFailed Then
                 ' Reset so that only failures in the reconnect attempt decide the result.
-                fSuccess = False
+                fFailed = False
                 'close the socket service linking to the remote machine then unregister the channel
                 RemoveOPCSystemsService(NetworkNode, False)
 
@@ -111,10 +111,10 @@ Partial Public Class OPCTrendControl
                 Try
                     objOPCSystems = System.Activator.GetObject(GetType(OPCSystemsInterface.IOPCSystems), uri)
                 Catch ex As Exception
-                    fSuccess = True
+                    fFailed = True
                 End Try
 
-                If Not (objOPCSystems Is Nothing) And fSuccess = False Then
+                If Not (objOPCSystems Is Nothing) And fFailed = False Then
                     'see if the remote machine exports the type IOPCSystems. this is determined by GetOPCSystems()
                     Try
                         ' GetVersion must succeed before the proxy replaces the cached one.
@@ -140,13 +140,13 @@ Partial Public Class OPCTrendControl
                                 colWrappers.Add(NetworkNode, WrapperObject)
                             End If
                         Catch ex As Exception
-                            fSuccess = True
+                            fFailed = True
                         End Try
                         ' Indexer assignment adds the key if the removal above took it out, and
                         ' replaces the value otherwise.
                         colOPCSystems.Item(NetworkNode) = objOPCSystems
                     Catch ex As Exception
-                        fSuccess = True
+                        fFailed = True
                     End Try
                 End If
             End If
@@ -154,7 +154,7 @@ Partial Public Class OPCTrendControl
 
         ' Any failure drops the node's cached proxy, so the next call takes the first-connection
         ' path again.
-        If fSuccess Then
+        If fFailed Then
             'an error has occured.  remove the refences to the OPCSystemsClient object
 
             'remove this networknodes entry from the colOPCSystems collection so we can add to it later
@@ -167,7 +167,7 @@ Partial Public Class OPCTrendControl
         End If
 
         'Return the state of the function
-        Return Not fSuccess
+        Return Not fFailed
 
     End Function
 
@@ -207,10 +207,6 @@ Partial Public Class OPCTrendControl
             End Try
         End Try
 
-        Try
-        Catch ex As Exception
-
-        End Try
         ' With the runtime menu disabled, the context menu is cleared on the grid and the control
         ' too, so no right-click menu appears anywhere in the control.
         If m_ChartParameters.Toolbar.EnableRuntimeMenu Then
@@ -262,7 +258,7 @@ Partial Public Class OPCTrendControl
 
         ' CType throws if the primary Y axis scale is not linear, so the chart state must provide
         ' a linear scale there.
-        m_linearScaleYAxis = CType(CType(m_Chart.Axis(StandardAxis.PrimaryY), Nevron.Chart.NAxisBase).ScaleConfigurator, NLinearScaleConfigurator)
+        m_linearScaleYAxis = CType(m_Chart.Axis(StandardAxis.PrimaryY).ScaleConfigurator, NLinearScaleConfigurator)
 
 
         'store a reference to the NAxisBase with standardaxis.primary Y.
@@ -397,7 +393,7 @@ Partial Public Class OPCTrendControl
         m_DateTimeScale.MajorTickMode = Nevron.Chart.MajorTickMode.ScaledCustomTicks
         m_DateTimeScale.AutoLabels = True
 
-        CType(m_Chart.Axis(StandardAxis.PrimaryX), Nevron.Chart.NAxisBase).ScaleConfigurator = m_DateTimeScale
+        m_Chart.Axis(StandardAxis.PrimaryX).ScaleConfigurator = m_DateTimeScale
 
         ' History mode takes precedence over a loaded trend file, and both take precedence over
         ' live mode.
@@ -406,13 +402,13 @@ Partial Public Class OPCTrendControl
             ' One second is 10,000,000 ticks, so the time frame in seconds is converted to ticks.
             ' For example, 600 seconds gives -6,000,000,000 ticks, which puts the start 10 minutes
             ' before the stop time.
-            xAxisStartDate = xAxisStopDate.AddTicks(m_HistoryTimeFrame * -10000000)
+            xAxisStartDate = xAxisStopDate.AddTicks(m_HistoryTimeFrame * -TimeSpan.TicksPerSecond)
         ElseIf m_InLoadTrendDataMode Then
             xAxisStopDate = m_LoadTrendDataEndDateTime 'used if we are asking for history
-            xAxisStartDate = xAxisStopDate.AddTicks(m_LoadTrendDataTimeFrame * -10000000)
+            xAxisStartDate = xAxisStopDate.AddTicks(m_LoadTrendDataTimeFrame * -TimeSpan.TicksPerSecond)
         Else
             xAxisStopDate = Now()
-            xAxisStartDate = xAxisStopDate.AddTicks(m_ChartParameters.ChartRates.TimeFrame * -10000000)
+            xAxisStartDate = xAxisStopDate.AddTicks(m_ChartParameters.ChartRates.TimeFrame * -TimeSpan.TicksPerSecond)
         End If
 
         ChartSetupXAxis(xAxisStopDate, False)
@@ -456,7 +452,7 @@ Partial Public Class OPCTrendControl
 
             'create some custom axes
             Dim NewAxis As Nevron.Chart.NAxis
-            Dim diffIndex, axesCount As Integer
+            Dim penIndex, axesCount As Integer
             Dim tempPen As ClassPen
 
             ' In load mode the axes follow the pens read from the trend file, so
@@ -468,12 +464,12 @@ Partial Public Class OPCTrendControl
             End If
 
 
-            For diffIndex = 0 To axesCount - 1
+            For penIndex = 0 To axesCount - 1
 
                 If m_InLoadTrendDataMode Then
-                    tempPen = Me.m_LoadTrendDataPens(diffIndex)
+                    tempPen = Me.m_LoadTrendDataPens(penIndex)
                 Else
-                    tempPen = Me.m_ChartParameters.Pens(diffIndex)
+                    tempPen = Me.m_ChartParameters.Pens(penIndex)
                 End If
                 NewAxis = m_Chart.Axes.AddCustomAxis(AxisOrientation.Vertical, AxisDockZone.FrontLeft)
                 ReDim Preserve m_CustomAxisIDArray(m_CustomAxisIDArray.GetLength(0))
@@ -486,7 +482,7 @@ Partial Public Class OPCTrendControl
             Next
         ElseIf m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedAbsolute Or m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedAutoScale Or m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedPercentOfPenRanges Then
 
-            Dim diffIndex As Integer
+            Dim penIndex As Integer
             Dim NewAxis As Nevron.Chart.NAxis
             Dim tempPen As ClassPen
             Dim possibleYAxisAssignedToPen, currentYAxisAssignedToPen, axesCount As Integer
@@ -509,12 +505,12 @@ Partial Public Class OPCTrendControl
                 'see if there is a YAxis available to be created - find the lowest numbered which is not CurrentYAxisAssignedToPen
                 possibleYAxisAssignedToPen = Int32.MaxValue
 
-                For diffIndex = 0 To axesCount - 1
+                For penIndex = 0 To axesCount - 1
 
                     If m_InLoadTrendDataMode Then
-                        tempPen = Me.m_LoadTrendDataPens(diffIndex)
+                        tempPen = Me.m_LoadTrendDataPens(penIndex)
                     Else
-                        tempPen = Me.m_ChartParameters.Pens(diffIndex)
+                        tempPen = Me.m_ChartParameters.Pens(penIndex)
                     End If
 
                     If tempPen.StackedChartNumber > currentYAxisAssignedToPen Then
@@ -532,12 +528,12 @@ Partial Public Class OPCTrendControl
                     currentYAxisAssignedToPen = possibleYAxisAssignedToPen
                     moreAxesToBeCreated = True
 
-                    For diffIndex = 0 To axesCount - 1
+                    For penIndex = 0 To axesCount - 1
 
                         If m_InLoadTrendDataMode Then
-                            tempPen = Me.m_LoadTrendDataPens(diffIndex)
+                            tempPen = Me.m_LoadTrendDataPens(penIndex)
                         Else
-                            tempPen = Me.m_ChartParameters.Pens(diffIndex)
+                            tempPen = Me.m_ChartParameters.Pens(penIndex)
                         End If
 
                         'is the current pen assigned to CurrentYAxisAssignedToPen?

@@ -60,8 +60,7 @@ Partial Public Class OPCTrendControl
 
                 'default series color
                 NewSeries.BorderStyle.Color = System.Drawing.Color.Blue
-                Dim PenLength As New NLength(1)
-                NewSeries.BorderStyle.Width = PenLength
+                NewSeries.BorderStyle.Width = New NLength(1)
                 'default series fill
                 NewSeries.FillStyle = New NColorFillStyle(System.Drawing.Color.Blue)
 
@@ -138,8 +137,7 @@ Partial Public Class OPCTrendControl
 
                     NewSeries.BorderStyle.Factor = CurrentPen.LineBorderStyleFactor
                     NewSeries.BorderStyle.Color = CurrentPen.LineBorderColor
-                    Dim PenLength As New NLength(CurrentPen.LineBorderWidth)
-                    NewSeries.BorderStyle.Width = PenLength
+                    NewSeries.BorderStyle.Width = New NLength(CurrentPen.LineBorderWidth)
                     NewSeries.FillStyle = New NColorFillStyle(CurrentPen.LineFillColor)
 
                     Select Case CurrentPen.MarkerStyle
@@ -260,16 +258,14 @@ Partial Public Class OPCTrendControl
         Dim CurrentPen As ClassPen
         Dim PenIndex As Integer
         Dim PointIndex As Integer
-        Dim nowTimeStamp As New DateTime
 
         'add some dummy fake data, only when not in history or load trend data mode
         If Not m_InHistoryMode Then
             If Not m_InLoadTrendDataMode Then
 
-                nowTimeStamp = Now
                 ' One tick is 100 ns, so seconds are multiplied by 10,000,000. A 60 s frame starts
                 ' 600,000,000 ticks before now.
-                Dim timeStartStamp As DateTime = nowTimeStamp.AddTicks(CLng(-m_ChartParameters.ChartRates.TimeFrame * 10000000))
+                Dim timeStartStamp As DateTime = Now.AddTicks(CLng(-m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond))
                 ' CInt rounds to nearest with ties to even, so a 60 s frame at a 1 s rate gives 60
                 ' points, while 10 / 4 = 2.5 gives 2. A SampleRate of zero makes the quotient
                 ' infinite and CInt throws OverflowException.
@@ -277,13 +273,13 @@ Partial Public Class OPCTrendControl
 
                 If m_ChartParameters.Pens.GetLength(0) < 1 Then
                     'get series
-                    Dim NewSeries As NLineSeries = m_Chart.Series(0)
+                    Dim CurrentSeries As NLineSeries = m_Chart.Series(0)
 
                     'reset chart arrays
                     If Not m_InRuntime Then
 
-                        NewSeries.Values.Clear()
-                        NewSeries.XValues.Clear()
+                        CurrentSeries.Values.Clear()
+                        CurrentSeries.XValues.Clear()
 
                         'create some new dates
                         TempDateTime = timeStartStamp
@@ -294,11 +290,11 @@ Partial Public Class OPCTrendControl
                             TempValue += m_ChartParameters.YAxis.RangeLow
 
                             'get date time
-                            NewSeries.XValues.Add(TempDateTime.ToOADate)
-                            TempDateTime = TempDateTime.AddTicks(CLng(m_ChartParameters.ChartRates.SampleRate * 10000000))
+                            CurrentSeries.XValues.Add(TempDateTime.ToOADate)
+                            TempDateTime = TempDateTime.AddTicks(CLng(m_ChartParameters.ChartRates.SampleRate * TimeSpan.TicksPerSecond))
 
                             'add value
-                            NewSeries.Values.Add(TempValue)
+                            CurrentSeries.Values.Add(TempValue)
                         Next PointIndex
                     End If
                 Else
@@ -308,13 +304,13 @@ Partial Public Class OPCTrendControl
                         CurrentPen = m_ChartParameters.Pens(PenIndex)
 
                         'get series
-                        Dim NewSeries As NLineSeries = m_Chart.Series(PenIndex)
+                        Dim CurrentSeries As NLineSeries = m_Chart.Series(PenIndex)
 
                         'reset chart arrays
                         If Not m_InRuntime Then
 
-                            NewSeries.Values.Clear()
-                            NewSeries.XValues.Clear()
+                            CurrentSeries.Values.Clear()
+                            CurrentSeries.XValues.Clear()
 
                             'create some new dates
                             TempDateTime = timeStartStamp
@@ -327,11 +323,11 @@ Partial Public Class OPCTrendControl
                                 TempValue += CurrentPen.YAxisRangeLow
 
                                 'get date time
-                                NewSeries.XValues.Add(TempDateTime.ToOADate)
-                                TempDateTime = TempDateTime.AddTicks(CLng(m_ChartParameters.ChartRates.SampleRate * 10000000))
+                                CurrentSeries.XValues.Add(TempDateTime.ToOADate)
+                                TempDateTime = TempDateTime.AddTicks(CLng(m_ChartParameters.ChartRates.SampleRate * TimeSpan.TicksPerSecond))
 
                                 'add value
-                                NewSeries.Values.Add(TempValue)
+                                CurrentSeries.Values.Add(TempValue)
                             Next PointIndex
                         End If
 
@@ -341,8 +337,8 @@ Partial Public Class OPCTrendControl
                            (m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedAbsolute) Or _
                            (m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedAutoScale) Or _
                            (m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedPercentOfPenRanges) Then
-                            NewSeries.DisplayOnAxis(StandardAxis.PrimaryY, False)
-                            NewSeries.DisplayOnAxis(CurrentPen.CustomAxisId, True)
+                            CurrentSeries.DisplayOnAxis(StandardAxis.PrimaryY, False)
+                            CurrentSeries.DisplayOnAxis(CurrentPen.CustomAxisId, True)
                         End If
                     Next PenIndex
                 End If
@@ -360,9 +356,9 @@ Partial Public Class OPCTrendControl
 
         'clear all current chart series data
         For PenIndex = 0 To m_Chart.Series.Count - 1
-            Dim NewSeries As NLineSeries = m_Chart.Series(PenIndex)
-            NewSeries.Values.Clear()
-            NewSeries.XValues.Clear()
+            Dim CurrentSeries As NLineSeries = m_Chart.Series(PenIndex)
+            CurrentSeries.Values.Clear()
+            CurrentSeries.XValues.Clear()
         Next PenIndex
 
         'clear data from legend hashtable and arrays

@@ -44,8 +44,8 @@ Partial Public Class OPCTrendControl
         'Round min to tick
         m_linearScaleYAxis.RoundToTickMin = m_ChartParameters.YAxis.ScaleRangeRound
         ' make sure low limit is lower than high limit
-        RangeHigh = CDbl(m_ChartParameters.YAxis.RangeHigh)
-        RangeLow = CDbl(m_ChartParameters.YAxis.RangeLow)
+        RangeHigh = m_ChartParameters.YAxis.RangeHigh
+        RangeLow = m_ChartParameters.YAxis.RangeLow
         ' An inverted or empty range is corrected, e.g. low 100 and high 50 or 100 give high
         ' 100.01, so the range and CustomStep below are never 0.
         If RangeHigh <= RangeLow Then RangeHigh = RangeLow + 0.01

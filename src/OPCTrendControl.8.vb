@@ -49,9 +49,8 @@ Partial Public Class OPCTrendControl
 
         Dim Axis As NAxis
         Dim ScaleConfigurator As NLinearScaleConfigurator
-        Dim VisibleAxis As Boolean
         Dim i As Integer
-        Dim hash As Hashtable
+        Dim ownedStackNumbers As Hashtable
         Dim number, n As Integer
         Dim stacknumbers As ArrayList
         Dim YAxisMax As Double
@@ -68,7 +67,7 @@ Partial Public Class OPCTrendControl
 
         stacknumbers = New ArrayList
 
-        hash = New Hashtable
+        ownedStackNumbers = New Hashtable
 
         ' Only the percent and stacked scale modes lay out per-pen axes here; in any other mode
         ' the method only refreshes the chart.
@@ -111,8 +110,6 @@ Partial Public Class OPCTrendControl
 
                     Next
 
-                    VisibleAxis = False
-
                     ' The loop stops when no pen has a higher stack number; with no pens, or none
                     ' above zero, the list stays empty.
                     If min < Integer.MaxValue Then
@@ -148,11 +145,11 @@ Partial Public Class OPCTrendControl
 
                 If Not (Axis Is Nothing) Then
 
-                    Dim visible, show, percentagePerScale As Boolean
+                    Dim axisHidden, show, ownsScale As Boolean
 
                     show = False
-                    visible = False
-                    percentagePerScale = False
+                    axisHidden = False
+                    ownsScale = False
 
                     If Me.m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.PercentOfPenRanges Then
                         ' And binds tighter than Or, so the axis shows for the range-label pen
@@ -165,11 +162,11 @@ Partial Public Class OPCTrendControl
                         If show Then
                             Axis.Anchor = New NDockAxisAnchor(AxisDockZone.FrontLeft, True)
                         End If
-                        visible = Not show
+                        axisHidden = Not show
                         ' Only the range-label pen owns the scale, so at most one axis draws the
                         ' grid in this mode.
-                        percentagePerScale = Me.m_ChartParameters.YAxis.Visible And _
-                                                     Me.m_ChartParameters.YAxis.RangeLabelPenNumber = i
+                        ownsScale = Me.m_ChartParameters.YAxis.Visible And _
+                                    Me.m_ChartParameters.YAxis.RangeLabelPenNumber = i
 
 
                     Else
@@ -178,16 +175,16 @@ Partial Public Class OPCTrendControl
                         ' The first pen in array order for each stack number owns that stack's
                         ' scale: its axis follows the Y-axis visibility and only it may draw grid
                         ' lines for the stack.
-                        If Not hash.Contains(Pen.StackedChartNumber) Then
+                        If Not ownedStackNumbers.Contains(Pen.StackedChartNumber) Then
 
                             Axis.Visible = Me.m_ChartParameters.YAxis.Visible
                             show = Me.m_ChartParameters.YAxis.Visible
-                            hash.Add(Pen.StackedChartNumber, Pen.StackedChartNumber)
-                            percentagePerScale = True
+                            ownedStackNumbers.Add(Pen.StackedChartNumber, Pen.StackedChartNumber)
+                            ownsScale = True
                         Else
                             ' Later pens in a stack show their own labels only in
                             ' StackedPercentOfPenRanges mode; in the other stacked modes show and
-                            ' visible stay False, so their axes get no styling, their grid is
+                            ' axisHidden stay False, so their axes get no styling, their grid is
                             ' turned off and in StackedAbsolute they get no range view.
                             If Me.m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedPercentOfPenRanges Then
                                 show = Me.m_ChartParameters.YAxis.Visible And _
@@ -196,8 +193,8 @@ Partial Public Class OPCTrendControl
                                 If show Then
                                     Axis.Anchor = New NDockAxisAnchor(AxisDockZone.FrontLeft, True)
                                 End If
-                                visible = Not show
-                                percentagePerScale = False
+                                axisHidden = Not show
+                                ownsScale = False
                             End If
                         End If
 
@@ -221,9 +218,9 @@ Partial Public Class OPCTrendControl
 
                     End If
                     ScaleConfigurator = Axis.ScaleConfigurator
-                    ' In every branch above visible is either False or Not show, so this test
+                    ' In every branch above axisHidden is either False or Not show, so this test
                     ' equals show.
-                    If show And Not visible Then
+                    If show And Not axisHidden Then
                         ScaleConfigurator.RoundToTickMax = Me.m_ChartParameters.YAxis.ScaleRangeRound
                         ScaleConfigurator.RoundToTickMin = Me.m_ChartParameters.YAxis.ScaleRangeRound
                         ScaleConfigurator.LabelStyle.TextStyle.FillStyle = New NColorFillStyle(Pen.LineFillColor)
@@ -261,14 +258,14 @@ Partial Public Class OPCTrendControl
                         ' m_AutoScaleSet ends up with the value from the last pen that reached
                         ' either branch.
                         Me.m_AutoScaleSet = True
-                    ElseIf show And Not visible Or Me.m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.PercentOfPenRanges Or _
+                    ElseIf show And Not axisHidden Or Me.m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.PercentOfPenRanges Or _
                         Me.m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.StackedPercentOfPenRanges Then
                         Me.m_AutoScaleSet = False
                         Axis.View = New NRangeAxisView(New NRange1DD(YAxisMin, YAxisMax))
                         ScaleConfigurator.MinorTickCount = Me.m_ChartParameters.YAxis.LabelSubTicks
                     End If
 
-                    If show And Not visible Then
+                    If show And Not axisHidden Then
 
                         Try
                             ' An empty format shows whole numbers. Any exception from a format
@@ -300,33 +297,33 @@ Partial Public Class OPCTrendControl
                     ' The grid is drawn only on visible walls and only by a shown axis that owns
                     ' its scale. When the wall is visible and the owning axis is hidden, neither
                     ' branch runs and the wall keeps its earlier setting.
-                    If Me.m_ChartParameters.Walls.FrontWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.FrontWallVisible And show And ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Front, Me.m_ChartParameters.YAxis.GridMajorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.FrontWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.FrontWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Front, False)
                     End If
 
 
-                    If Me.m_ChartParameters.Walls.BackWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.BackWallVisible And show And ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Back, Me.m_ChartParameters.YAxis.GridMajorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.BackWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.BackWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Back, False)
                     End If
 
-                    If Me.m_ChartParameters.Walls.LeftWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.LeftWallVisible And show And ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Left, Me.m_ChartParameters.YAxis.GridMajorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.LeftWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.LeftWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Left, False)
                     End If
 
-                    If Me.m_ChartParameters.Walls.RightWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.RightWallVisible And show And ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Right, Me.m_ChartParameters.YAxis.GridMajorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.RightWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.RightWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MajorGridStyle.SetShowAtWall(ChartWallType.Right, False)
                     End If
 
 
-                    If show And Not visible Then
+                    If show And Not axisHidden Then
                         Select Case Me.m_ChartParameters.YAxis.GridMajorStyle
                             Case LineStyleTypes.Dash
                                 ScaleConfigurator.MajorGridStyle.LineStyle.Pattern = LinePattern.Dash
@@ -342,42 +339,39 @@ Partial Public Class OPCTrendControl
                         ScaleConfigurator.MajorGridStyle.LineStyle.Factor = Me.m_ChartParameters.YAxis.GridMajorStyleFactor
                         ScaleConfigurator.MajorGridStyle.LineStyle.Color = Me.m_ChartParameters.YAxis.GridMajorColor
 
-                        Dim len As NLength
-                        len = New NLength(Me.m_ChartParameters.YAxis.GridMajorWidth)
-                        ScaleConfigurator.MajorGridStyle.LineStyle.Width = len
+                        ScaleConfigurator.MajorGridStyle.LineStyle.Width = New NLength(Me.m_ChartParameters.YAxis.GridMajorWidth)
                         ' A hidden grid is also given zero width.
                         If Not Me.m_ChartParameters.YAxis.GridMajorVisible Then
-                            len = New NLength(0)
-                            ScaleConfigurator.MajorGridStyle.LineStyle.Width = len
+                            ScaleConfigurator.MajorGridStyle.LineStyle.Width = New NLength(0)
                         End If
 
                     End If
 
-                    If Me.m_ChartParameters.Walls.FrontWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.FrontWallVisible And show And ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Front, Me.m_ChartParameters.YAxis.GridMinorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.FrontWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.FrontWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Front, False)
                     End If
 
-                    If Me.m_ChartParameters.Walls.BackWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.BackWallVisible And show And ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Back, Me.m_ChartParameters.YAxis.GridMinorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.BackWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.BackWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Back, False)
                     End If
 
-                    If Me.m_ChartParameters.Walls.LeftWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.LeftWallVisible And show And ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Left, Me.m_ChartParameters.YAxis.GridMinorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.LeftWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.LeftWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Left, False)
                     End If
 
-                    If Me.m_ChartParameters.Walls.RightWallVisible And show And percentagePerScale Then
+                    If Me.m_ChartParameters.Walls.RightWallVisible And show And ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Right, Me.m_ChartParameters.YAxis.GridMinorVisible)
-                    ElseIf Not Me.m_ChartParameters.Walls.RightWallVisible Or visible Or Not percentagePerScale Then
+                    ElseIf Not Me.m_ChartParameters.Walls.RightWallVisible Or axisHidden Or Not ownsScale Then
                         ScaleConfigurator.MinorGridStyle.SetShowAtWall(ChartWallType.Right, False)
                     End If
 
-                    If show And Not visible Then
+                    If show And Not axisHidden Then
                         Select Case Me.m_ChartParameters.YAxis.GridMinorStyle
                             Case LineStyleTypes.Dash
                                 ScaleConfigurator.MinorGridStyle.LineStyle.Pattern = LinePattern.Dash
@@ -393,12 +387,9 @@ Partial Public Class OPCTrendControl
                         ScaleConfigurator.MinorGridStyle.LineStyle.Factor = Me.m_ChartParameters.YAxis.GridMinorStyleFactor
                         ScaleConfigurator.MinorGridStyle.LineStyle.Color = Me.m_ChartParameters.YAxis.GridMinorColor
 
-                        Dim len As NLength
-                        len = New NLength(Me.m_ChartParameters.YAxis.GridMinorWidth)
-                        ScaleConfigurator.MinorGridStyle.LineStyle.Width = len
+                        ScaleConfigurator.MinorGridStyle.LineStyle.Width = New NLength(Me.m_ChartParameters.YAxis.GridMinorWidth)
                         If Not Me.m_ChartParameters.YAxis.GridMinorVisible Then
-                            len = New NLength(0)
-                            ScaleConfigurator.MinorGridStyle.LineStyle.Width = len
+                            ScaleConfigurator.MinorGridStyle.LineStyle.Width = New NLength(0)
                         End If
                     End If
                 End If
@@ -467,11 +458,11 @@ Partial Public Class OPCTrendControl
         If m_InHistoryMode Then
             ' A DateTime tick is 100 ns, so seconds are multiplied by 10,000,000; e.g. a 600 s
             ' frame starts 6,000,000,000 ticks, or 10 minutes, before the end.
-            ChartMinDataTime = ChartMaxDataTime.AddTicks(CLng(-m_HistoryTimeFrame * 10000000))
+            ChartMinDataTime = ChartMaxDataTime.AddTicks(CLng(-m_HistoryTimeFrame * TimeSpan.TicksPerSecond))
         ElseIf m_InLoadTrendDataMode Then
-            ChartMinDataTime = ChartMaxDataTime.AddTicks(CLng(-m_LoadTrendDataTimeFrame * 10000000))
+            ChartMinDataTime = ChartMaxDataTime.AddTicks(CLng(-m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond))
         Else
-            ChartMinDataTime = ChartMaxDataTime.AddTicks(CLng(-Me.m_ChartParameters.ChartRates.TimeFrame * 10000000))
+            ChartMinDataTime = ChartMaxDataTime.AddTicks(CLng(-Me.m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond))
         End If
 
         ' The date-time scale works in OLE Automation dates, hence ToOADate.
@@ -522,12 +513,9 @@ Partial Public Class OPCTrendControl
         End Select
         m_DateTimeScale.MajorGridStyle.LineStyle.Factor = Me.m_ChartParameters.XAxis.GridMajorStyleFactor
         m_DateTimeScale.MajorGridStyle.LineStyle.Color = Me.m_ChartParameters.XAxis.GridMajorColor
-        Dim len As NLength
-        len = New NLength(Me.m_ChartParameters.XAxis.GridMajorWidth)
-        m_DateTimeScale.MajorGridStyle.LineStyle.Width = len
+        m_DateTimeScale.MajorGridStyle.LineStyle.Width = New NLength(Me.m_ChartParameters.XAxis.GridMajorWidth)
         If Not Me.m_ChartParameters.XAxis.GridMajorVisible Then
-            len = New NLength(0)
-            m_DateTimeScale.MajorGridStyle.LineStyle.Width = len
+            m_DateTimeScale.MajorGridStyle.LineStyle.Width = New NLength(0)
         End If
 
         ' Draw the vertical grid lines on the BACK wall if requested for minor ticks
@@ -566,11 +554,9 @@ Partial Public Class OPCTrendControl
 
         m_DateTimeScale.MinorGridStyle.LineStyle.Factor = Me.m_ChartParameters.XAxis.GridMinorStyleFactor
         m_DateTimeScale.MinorGridStyle.LineStyle.Color = Me.m_ChartParameters.XAxis.GridMinorColor
-        len = New NLength(Me.m_ChartParameters.XAxis.GridMinorWidth)
-        m_DateTimeScale.MinorGridStyle.LineStyle.Width = len
+        m_DateTimeScale.MinorGridStyle.LineStyle.Width = New NLength(Me.m_ChartParameters.XAxis.GridMinorWidth)
         If Not Me.m_ChartParameters.XAxis.GridMinorVisible Then
-            len = New NLength(0)
-            m_DateTimeScale.MinorGridStyle.LineStyle.Width = len
+            m_DateTimeScale.MinorGridStyle.LineStyle.Width = New NLength(0)
         End If
 
         If RefreshChart Then

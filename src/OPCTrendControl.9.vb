@@ -108,9 +108,7 @@ Partial Public Class OPCTrendControl
 
         Dim DescriptionString As String = Now.ToString(m_ChartParameters.XAxis.DateTimeFormat)
         cell.Text = DescriptionString
-        Dim nl As NLength
-        nl = New NLength(0)
-        cell.MarkLineStyle.Width = nl
+        cell.MarkLineStyle.Width = New NLength(0)
         cell.MarkShape = Nevron.Chart.LegendMarkShape.None
         cell.TextStyle.FontStyle = New NFontStyle(m_ChartParameters.Legend.Font)
         cell.TextStyle.FillStyle = New NColorFillStyle(m_ChartParameters.Legend.TextColor)
@@ -164,8 +162,7 @@ Partial Public Class OPCTrendControl
                 End If
                 cell.Text = DescriptionString
 
-                nl = New NLength(mypen.LineBorderWidth)
-                cell.MarkLineStyle.Width = nl
+                cell.MarkLineStyle.Width = New NLength(mypen.LineBorderWidth)
                 cell.MarkLineStyle.Factor = mypen.LineBorderStyleFactor
                 cell.MarkLineStyle.Color = mypen.LineBorderColor
                 ' An unmatched style leaves the cell's default pattern.
@@ -227,8 +224,7 @@ Partial Public Class OPCTrendControl
                 ' wins, leaving text only.
                 If Not m_ChartParameters.Legend.ShowLines Then
                     cell.MarkShape = Nevron.Chart.LegendMarkShape.None
-                    nl = New NLength(0)
-                    cell.MarkLineStyle.Width = nl
+                    cell.MarkLineStyle.Width = New NLength(0)
                 End If
 
                 m_Legend.Data.Items.Add(cell)
@@ -265,7 +261,6 @@ Partial Public Class OPCTrendControl
         Dim mypen As ClassPen
         Dim cAxis As Nevron.Chart.NAxis
         Dim constLine As NAxisConstLine
-        Dim nl As NLength
         If m_ChartParameters.Limits.HighLimitVisible Then
 
             ' The line is created once and then updated in place. This keeps repeated calls from
@@ -289,8 +284,7 @@ Partial Public Class OPCTrendControl
             End Select
             m_constantLineHighLimit.StrokeStyle.Factor = m_ChartParameters.Limits.HighLimitLineStyleFactor
             m_constantLineHighLimit.StrokeStyle.Color = m_ChartParameters.Limits.HighLimitLineColor
-            nl = New NLength(m_ChartParameters.Limits.HighLimitLineWidth)
-            m_constantLineHighLimit.StrokeStyle.Width = nl
+            m_constantLineHighLimit.StrokeStyle.Width = New NLength(m_ChartParameters.Limits.HighLimitLineWidth)
 
         Else
             If Not m_constantLineHighLimit Is Nothing Then
@@ -324,8 +318,7 @@ Partial Public Class OPCTrendControl
             End Select
             m_constantLineLowLimit.StrokeStyle.Factor = m_ChartParameters.Limits.LowLimitLineStyleFactor
             m_constantLineLowLimit.StrokeStyle.Color = m_ChartParameters.Limits.LowLimitLineColor
-            nl = New NLength(m_ChartParameters.Limits.LowLimitLineWidth)
-            m_constantLineLowLimit.StrokeStyle.Width = nl
+            m_constantLineLowLimit.StrokeStyle.Width = New NLength(m_ChartParameters.Limits.LowLimitLineWidth)
         Else
             If Not m_constantLineLowLimit Is Nothing Then
                 Try
@@ -378,8 +371,7 @@ Partial Public Class OPCTrendControl
                         End Select
                         constLine.StrokeStyle.Factor = m_ChartParameters.Limits.HighLimitLineStyleFactor
                         constLine.StrokeStyle.Color = m_ChartParameters.Limits.HighLimitLineColor
-                        nl = New NLength(m_ChartParameters.Limits.HighLimitLineWidth)
-                        constLine.StrokeStyle.Width = nl
+                        constLine.StrokeStyle.Width = New NLength(m_ChartParameters.Limits.HighLimitLineWidth)
                     End If
                     If m_ChartParameters.Limits.LowLimitVisible Then
                         constLine = cAxis.ConstLines.Add()
@@ -398,8 +390,7 @@ Partial Public Class OPCTrendControl
                         End Select
                         constLine.StrokeStyle.Factor = m_ChartParameters.Limits.LowLimitLineStyleFactor
                         constLine.StrokeStyle.Color = m_ChartParameters.Limits.LowLimitLineColor
-                        nl = New NLength(m_ChartParameters.Limits.LowLimitLineWidth)
-                        constLine.StrokeStyle.Width = nl
+                        constLine.StrokeStyle.Width = New NLength(m_ChartParameters.Limits.LowLimitLineWidth)
                     End If
                 End If
             Next
@@ -414,16 +405,15 @@ Partial Public Class OPCTrendControl
     Private Sub ChartSetupMissingDataAppearance(ByVal RefreshChart As Boolean)
         Dim i As Integer
         Dim mySeries As NLineSeries
-        Dim nds As Nevron.Chart.NDataSeries
-        Dim nsc As Nevron.Chart.NDataSeriesCollection
+        Dim dataSeries As Nevron.Chart.NDataSeries
+        Dim dataSeriesList As Nevron.Chart.NDataSeriesCollection
         Dim PenCount As Integer
         If m_InLoadTrendDataMode Then
             PenCount = m_LoadTrendDataPens.GetLength(0)
         Else
             PenCount = m_ChartParameters.Pens.GetLength(0)
         End If
-        Dim sb As Nevron.Chart.NSeries
-        Dim nl As NLength
+        Dim chartSeries As Nevron.Chart.NSeries
         For i = 0 To PenCount - 1
             ' Series are looked up by pen index, so series i is taken to belong to pen i. Any
             ' series beyond the pen count gets no appearance settings here, though the value mode
@@ -439,8 +429,7 @@ Partial Public Class OPCTrendControl
                     Case LineStyleTypes.Dot : mySeries.EmptyDataPointsAppearance.BorderStyle.Pattern = Nevron.GraphicsCore.LinePattern.Dot
                     Case LineStyleTypes.Solid : mySeries.EmptyDataPointsAppearance.BorderStyle.Pattern = Nevron.GraphicsCore.LinePattern.Solid
                 End Select
-                nl = New NLength(m_ChartParameters.MissingDataAppearance.LineWidth)
-                mySeries.EmptyDataPointsAppearance.BorderStyle.Width = nl
+                mySeries.EmptyDataPointsAppearance.BorderStyle.Width = New NLength(m_ChartParameters.MissingDataAppearance.LineWidth)
                 mySeries.EmptyDataPointsAppearance.FillStyle = New NColorFillStyle(m_ChartParameters.MissingDataAppearance.FillColor)
                 ' Markers are hidden on empty points whichever appearance mode is chosen.
                 mySeries.EmptyDataPointsAppearance.MarkerStyle.Visible = False
@@ -453,15 +442,15 @@ Partial Public Class OPCTrendControl
         ' The value mode covers every series on the chart and every Y data series within it,
         ' unlike the appearance loop, which is bounded by the pen count.
         If m_Chart.Series.Count > 0 Then
-            For Each sb In m_Chart.Series
-                nsc = sb.GetDataSeries(Nevron.Chart.DataSeriesMask.AllYDataSeries, Nevron.Chart.DataSeriesMask.Value, False)
-                If nsc.Count > 0 Then
-                    For Each nds In nsc
+            For Each chartSeries In m_Chart.Series
+                dataSeriesList = chartSeries.GetDataSeries(Nevron.Chart.DataSeriesMask.AllYDataSeries, Nevron.Chart.DataSeriesMask.Value, False)
+                If dataSeriesList.Count > 0 Then
+                    For Each dataSeries In dataSeriesList
                         Select Case m_ChartParameters.MissingDataAppearance.Values
                             Case MissingDataValueTypes.Average
-                                nds.EmptyDataPoints.ValueMode = Nevron.Chart.EmptyDataPointsValueMode.Average
+                                dataSeries.EmptyDataPoints.ValueMode = Nevron.Chart.EmptyDataPointsValueMode.Average
                             Case MissingDataValueTypes.Skip
-                                nds.EmptyDataPoints.ValueMode = Nevron.Chart.EmptyDataPointsValueMode.Skip
+                                dataSeries.EmptyDataPoints.ValueMode = Nevron.Chart.EmptyDataPointsValueMode.Skip
                         End Select
                     Next
                 End If
