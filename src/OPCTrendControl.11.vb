@@ -28,7 +28,7 @@ Partial Public Class OPCTrendControl
         Dim ViewStartDateTime As Date
         Dim ViewEndDateTime As Date
         Dim value As Double
-        Dim value2 As Object
+        Dim rawValue As Object
         Dim NewBadValueAvail As Boolean
         Dim NewGoodValueAvail As Boolean
         Dim NewFullHistoryValueAvail As Boolean
@@ -54,17 +54,17 @@ Partial Public Class OPCTrendControl
         Dim TempPen As ClassPen
         Dim TrendDataPenIndex As Integer
         Dim LicenseCheckNeeded As Boolean
-        Dim Legend As NLegendItemCellData
+        Dim LegendCell As NLegendItemCellData
 
         Dim UpdateTrendData As Object()
         Dim CurrentTrendData As ClassTrendData
-        Dim NewSampleRate2 As Double
+        Dim NewTimeFrame As Double
         Dim CurrentHistoryNetworkNodeInfo As ClassHistoryNetworkNodeInfo
 
         Dim FirstDataValueUpdate As Boolean = False
         Dim UpdateTrendPageRangeNeeded As Boolean = False
-        Dim SavedLastX As Double = 0
-        Dim SavedLastX2 As Double = 1.0F
+        Dim SavedPageStartFraction As Double = 0
+        Dim SavedPageEndFraction As Double = 1.0F
 
         Dim NewDataValue As Boolean = False
         Dim FullHistoryFirstVariableRead As Boolean = False
@@ -113,7 +113,7 @@ Partial Public Class OPCTrendControl
                         UpdateTrendData = CurrentTrendData.TrendData
                         ' Temp is the node key here, but it is overwritten with legend text later
                         ' in the packet, so any lookup by node must come before the legend steps.
-                        Temp = CType(CurrentTrendData.NetworkNode, String)
+                        Temp = CurrentTrendData.NetworkNode
                         TrendIndex = UpdateTrendData(1)
                         HistoryMode = UpdateTrendData(2)
 
@@ -178,7 +178,7 @@ Partial Public Class OPCTrendControl
                             PlotStart = UpdateTrendData(6)
                             PlotEnd = UpdateTrendData(7)
                             NewSampleRate = UpdateTrendData(8)
-                            NewSampleRate2 = UpdateTrendData(9)
+                            NewTimeFrame = UpdateTrendData(9)
 
                             ' skip the data if the sample rate or the time frame have been changed
 
@@ -191,7 +191,7 @@ Partial Public Class OPCTrendControl
                                     NewDataAvail = True
                                 End If
 
-                                If NewSampleRate2 <> m_ChartParameters.ChartRates.TimeFrame Then
+                                If NewTimeFrame <> m_ChartParameters.ChartRates.TimeFrame Then
                                     NewDataAvail = True
                                 End If
 
@@ -206,8 +206,8 @@ Partial Public Class OPCTrendControl
                                     ' A positive time frame in a custom history packet replaces
                                     ' the history range with the one the packet carries. A zero or
                                     ' negative one is dropped unless full history is selected.
-                                    If NewSampleRate2 > 0 Then
-                                        m_HistoryTimeFrame = NewSampleRate2
+                                    If NewTimeFrame > 0 Then
+                                        m_HistoryTimeFrame = NewTimeFrame
                                         m_HistoryStartDateTime = PlotStart
                                         m_HistoryEndDateTime = PlotEnd
                                         ChartSetupXAxis(m_HistoryEndDateTime, True)
@@ -217,7 +217,7 @@ Partial Public Class OPCTrendControl
                                         End If
                                     End If
                                 Else
-                                    If NewSampleRate2 <> m_HistoryTimeFrame Then
+                                    If NewTimeFrame <> m_HistoryTimeFrame Then
                                         If m_ReturnFullHistorySelected = False Then
                                             NewDataAvail = True
                                         End If
@@ -495,7 +495,7 @@ Partial Public Class OPCTrendControl
                                 ' TimeFrame is in seconds and there are 10,000,000 ticks per
                                 ' second. For example, TimeFrame 600 puts the axis minimum 10
                                 ' minutes before m_LastChartMaxDateTime.
-                                XAxisMinDateTime = m_LastChartMaxDateTime.AddTicks(-(m_ChartParameters.ChartRates.TimeFrame * 10000000))
+                                XAxisMinDateTime = m_LastChartMaxDateTime.AddTicks(-(m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond))
                             End If
 
                             If HistoryMode = 3 Then
@@ -507,7 +507,8 @@ Partial Public Class OPCTrendControl
 
                                 If Not m_ReturnFullHistorySelected Then
                                     ' Keeps the smallest non-zero history sample rate seen, where
-                                    ' 0 means not yet set. The newer-sample test at 627 uses it.
+                                    ' 0 means not yet set. The newer-sample test in the sample loop
+                                    ' below uses it.
                                     If m_HistorySampleRate > NewSampleRate Or m_HistorySampleRate = 0 Then
                                         m_HistorySampleRate = NewSampleRate
                                     End If
@@ -526,11 +527,11 @@ Partial Public Class OPCTrendControl
                             If UpdateTrendPageRangeNeeded Then
                                 ' Saves the paged window as fractions of the whole view so the
                                 ' zoom survives the axis moving. For example, with view 0 to 100
-                                ' and page 20 to 60, SavedLastX is 0.2 and SavedLastX2 is 1 -
-                                ' 40/100 = 0.6.
-                                SavedLastX = m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin
-                                SavedLastX /= (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
-                                SavedLastX2 = 1.0F - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                                ' and page 20 to 60, SavedPageStartFraction is 0.2 and
+                                ' SavedPageEndFraction is 1 - 40/100 = 0.6.
+                                SavedPageStartFraction = m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin
+                                SavedPageStartFraction /= (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                                SavedPageEndFraction = 1.0F - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
                             End If
                             If HistoryMode = 0 Or HistoryMode = 1 Then
 
@@ -538,21 +539,21 @@ Partial Public Class OPCTrendControl
                                     ' Applies the saved fractions to the new time frame. For
                                     ' example, TimeFrame 600 with fractions 0.2 and 0.6 shows 120
                                     ' s to 360 s after m_LastXDateTimeMin.
-                                    ViewStartDateTime = m_LastXDateTimeMin.AddTicks((m_ChartParameters.ChartRates.TimeFrame * 10000000) * SavedLastX)
-                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_ChartParameters.ChartRates.TimeFrame * 10000000) * SavedLastX2)
+                                    ViewStartDateTime = m_LastXDateTimeMin.AddTicks((m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond) * SavedPageStartFraction)
+                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond) * SavedPageEndFraction)
                                 Else
                                     ViewStartDateTime = m_LastXDateTimeMin
-                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_ChartParameters.ChartRates.TimeFrame * 10000000))
+                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond))
                                 End If
                             End If
 
                             If HistoryMode = 3 Then
                                 If UpdateTrendPageRangeNeeded Then
-                                    ViewStartDateTime = m_LastXDateTimeMin.AddTicks((m_HistoryTimeFrame * 10000000) * SavedLastX)
-                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_HistoryTimeFrame * 10000000) * SavedLastX2)
+                                    ViewStartDateTime = m_LastXDateTimeMin.AddTicks((m_HistoryTimeFrame * TimeSpan.TicksPerSecond) * SavedPageStartFraction)
+                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_HistoryTimeFrame * TimeSpan.TicksPerSecond) * SavedPageEndFraction)
                                 Else
                                     ViewStartDateTime = m_LastXDateTimeMin
-                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_HistoryTimeFrame * 10000000))
+                                    ViewEndDateTime = m_LastXDateTimeMin.AddTicks((m_HistoryTimeFrame * TimeSpan.TicksPerSecond))
                                 End If
                             End If
 
@@ -562,11 +563,11 @@ Partial Public Class OPCTrendControl
                             If FirstDataValueUpdate Then
                                 ' Legend item 0 holds the view end time. Pen n is shown at legend
                                 ' item n.
-                                Legend = CType(m_Legend.Data.Items(0), NLegendItemCellData)
+                                LegendCell = CType(m_Legend.Data.Items(0), NLegendItemCellData)
 
-                                If Not Legend Is Nothing Then
+                                If Not LegendCell Is Nothing Then
                                     Temp = ViewEndDateTime.ToString(m_ChartParameters.XAxis.DateTimeFormat)
-                                    CType(Legend, NLegendTextCellData).Text = Temp
+                                    LegendCell.Text = Temp
                                 End If
 
                                 ' In history mode every pen entry is reset to "?" so pens without
@@ -575,12 +576,12 @@ Partial Public Class OPCTrendControl
                                     If Not m_Legend Is Nothing Then
                                         i = 0
 
-                                        For Each Legend In m_Legend.Data.Items
+                                        For Each LegendCell In m_Legend.Data.Items
 
                                             If i > 0 Then
-                                                If Not Legend Is Nothing Then
+                                                If Not LegendCell Is Nothing Then
                                                     Temp = "?"
-                                                    CType(Legend, NLegendTextCellData).Text = Temp
+                                                    LegendCell.Text = Temp
                                                 End If
                                             End If
 
@@ -628,7 +629,7 @@ Partial Public Class OPCTrendControl
                                 ' Pen indexes in the node are 1-based and 0 means no pen. Only
                                 ' pens with a legend value list are plotted.
                                 If TrendDataPenIndex > 0 AndAlso m_DataValuesForLegendHashtable.Contains(TrendDataPenIndex - 1) Then
-                                    TempPen = CType(m_ChartParameters.Pens(TrendDataPenIndex - 1), ClassPen)
+                                    TempPen = m_ChartParameters.Pens(TrendDataPenIndex - 1)
 
                                     ' When the pen is Nothing, Gain and Offset keep the values
                                     ' from the previous variable, or 0 on the first one.
@@ -646,11 +647,11 @@ Partial Public Class OPCTrendControl
                                             ' Places the first sample so the last one lands on
                                             ' PlotEnd. For example, PlotEnd 10:10:00, SampleRate 5
                                             ' and 120 values start at 10:00:05.
-                                            CurrentDateTime = PlotEnd.AddTicks(-((m_ChartParameters.ChartRates.SampleRate * 10000000) * (ValuesPerSample - 1)))
+                                            CurrentDateTime = PlotEnd.AddTicks(-((m_ChartParameters.ChartRates.SampleRate * TimeSpan.TicksPerSecond) * (ValuesPerSample - 1)))
                                         End If
 
                                         If HistoryMode = 3 Then
-                                            If Not m_ReturnFullHistorySelected Then CurrentDateTime = PlotEnd.AddTicks(-(m_HistoryTimeFrame * 10000000))
+                                            If Not m_ReturnFullHistorySelected Then CurrentDateTime = PlotEnd.AddTicks(-(m_HistoryTimeFrame * TimeSpan.TicksPerSecond))
                                         End If
 
                                         ' in live mode (HistoryMode = 0) start the buffer index after the newest sample
@@ -755,17 +756,17 @@ Partial Public Class OPCTrendControl
                                                                 ' Uses the same full-history row layout as the
                                                                 ' timestamp read, shifted one place past the
                                                                 ' timestamp, so variable 0 is at offset 1.
-                                                                value2 = UpdateTrendData(DataStartIndex + (SampleCounterMax * IncomingDataValueIndex) + (BufferSampleIndex * (SampleCounterMax + 1)) + VariableIndex + 1)
+                                                                rawValue = UpdateTrendData(DataStartIndex + (SampleCounterMax * IncomingDataValueIndex) + (BufferSampleIndex * (SampleCounterMax + 1)) + VariableIndex + 1)
                                                             Else
                                                                 ' History rows without timestamps hold
                                                                 ' SampleCounterMax entries per sample. For example,
                                                                 ' with DataStartIndex 12, SampleCounterMax 4,
                                                                 ' BufferSampleIndex 2 and variable 1, the index is
                                                                 ' 12 + 12 + 8 + 1 = 33.
-                                                                value2 = UpdateTrendData(DataStartIndex + (SampleCounterMax * IncomingDataValueIndex) + (BufferSampleIndex * SampleCounterMax) + VariableIndex)
+                                                                rawValue = UpdateTrendData(DataStartIndex + (SampleCounterMax * IncomingDataValueIndex) + (BufferSampleIndex * SampleCounterMax) + VariableIndex)
                                                             End If
 
-                                                            If value2 Is Nothing Then
+                                                            If rawValue Is Nothing Then
                                                                 NewBadValueAvail = True
 
                                                             Else
@@ -774,8 +775,8 @@ Partial Public Class OPCTrendControl
                                                                 ' Only these numeric types get gain and offset. Any
                                                                 ' other non-null object is stored and shown as it
                                                                 ' is.
-                                                                If value2.GetType() Is GetType(Double) Or value2.GetType() Is GetType(Int32) Or value2.GetType() Is GetType(UInt32) Or value2.GetType() Is GetType(Byte) Or value2.GetType() Is GetType(SByte) Or value2.GetType() Is GetType(UInt16) Or value2.GetType() Is GetType(Int16) Or value2.GetType() Is GetType(UInt64) Or value2.GetType() Is GetType(Int64) Or value2.GetType() Is GetType(Single) Then
-                                                                    value = CDbl(value2)
+                                                                If rawValue.GetType() Is GetType(Double) Or rawValue.GetType() Is GetType(Int32) Or rawValue.GetType() Is GetType(UInt32) Or rawValue.GetType() Is GetType(Byte) Or rawValue.GetType() Is GetType(SByte) Or rawValue.GetType() Is GetType(UInt16) Or rawValue.GetType() Is GetType(Int16) Or rawValue.GetType() Is GetType(UInt64) Or rawValue.GetType() Is GetType(Int64) Or rawValue.GetType() Is GetType(Single) Then
+                                                                    value = CDbl(rawValue)
                                                                     ' Apply gain and offset to all good values
                                                                     value = value * Gain + Offset
                                                                     NewGoodValueAvail = True
@@ -789,13 +790,13 @@ Partial Public Class OPCTrendControl
                                                             ' DataStartIndex 11, SampleCounterMax 4,
                                                             ' ValuesPerSample 10, variable 2 and slot 5, the
                                                             ' index is 11 + 12 + 22 + 5 = 50.
-                                                            value2 = UpdateTrendData(DataStartIndex + (SampleCounterMax * IncomingDataValueIndex) + (VariableIndex * (ValuesPerSample + 1)) + BufferSampleIndex)
+                                                            rawValue = UpdateTrendData(DataStartIndex + (SampleCounterMax * IncomingDataValueIndex) + (VariableIndex * (ValuesPerSample + 1)) + BufferSampleIndex)
 
-                                                            If value2 Is Nothing Then
+                                                            If rawValue Is Nothing Then
                                                                 NewBadValueAvail = True
 
                                                             Else
-                                                                If value2.GetType() Is GetType(Double) Or value2.GetType() Is GetType(Int32) Or value2.GetType() Is GetType(UInt32) Or value2.GetType() Is GetType(Byte) Or value2.GetType() Is GetType(SByte) Or value2.GetType() Is GetType(UInt16) Or value2.GetType() Is GetType(Int16) Or value2.GetType() Is GetType(UInt64) Or value2.GetType() Is GetType(Int64) Or value2.GetType() Is GetType(Single) Then
+                                                                If rawValue.GetType() Is GetType(Double) Or rawValue.GetType() Is GetType(Int32) Or rawValue.GetType() Is GetType(UInt32) Or rawValue.GetType() Is GetType(Byte) Or rawValue.GetType() Is GetType(SByte) Or rawValue.GetType() Is GetType(UInt16) Or rawValue.GetType() Is GetType(Int16) Or rawValue.GetType() Is GetType(UInt64) Or rawValue.GetType() Is GetType(Int64) Or rawValue.GetType() Is GetType(Single) Then
                                                                     NewGoodValueAvail = True
                                                                 Else
                                                                     NewGoodValueAvail = False
@@ -803,7 +804,7 @@ Partial Public Class OPCTrendControl
 
                                                                 If NewGoodValueAvail Then
                                                                     ' check for a bad number value here
-                                                                    value = CDbl(value2)
+                                                                    value = CDbl(rawValue)
 
                                                                     ' A value at or below Double.MinValue, including
                                                                     ' negative infinity, is treated as bad.
@@ -831,14 +832,14 @@ Partial Public Class OPCTrendControl
                                                         ' Averaged packets have no 3 x SampleCounterMax
                                                         ' header and hold ValuesPerSample slots per
                                                         ' variable. For example, 11 + 2 x 10 + 5 = 36.
-                                                        value2 = UpdateTrendData(DataStartIndex + (VariableIndex * ValuesPerSample) + BufferSampleIndex)
+                                                        rawValue = UpdateTrendData(DataStartIndex + (VariableIndex * ValuesPerSample) + BufferSampleIndex)
 
-                                                        If value2 Is Nothing Then
+                                                        If rawValue Is Nothing Then
                                                             NewBadValueAvail = True
                                                         Else
-                                                            If value2.GetType() Is GetType(Double) Or value2.GetType() Is GetType(Int32) Or value2.GetType() Is GetType(UInt32) Or value2.GetType() Is GetType(Byte) Or value2.GetType() Is GetType(SByte) Or value2.GetType() Is GetType(UInt16) Or value2.GetType() Is GetType(Int16) Or value2.GetType() Is GetType(UInt64) Or value2.GetType() Is GetType(Int64) Or value2.GetType() Is GetType(Single) Then
+                                                            If rawValue.GetType() Is GetType(Double) Or rawValue.GetType() Is GetType(Int32) Or rawValue.GetType() Is GetType(UInt32) Or rawValue.GetType() Is GetType(Byte) Or rawValue.GetType() Is GetType(SByte) Or rawValue.GetType() Is GetType(UInt16) Or rawValue.GetType() Is GetType(Int16) Or rawValue.GetType() Is GetType(UInt64) Or rawValue.GetType() Is GetType(Int64) Or rawValue.GetType() Is GetType(Single) Then
                                                                 NewGoodValueAvail = True
-                                                                value = CDbl(value2)
+                                                                value = CDbl(rawValue)
 
                                                                 If value <= Double.MinValue Then
                                                                     NewBadValueAvail = True
@@ -873,8 +874,8 @@ Partial Public Class OPCTrendControl
                                                             DataValuesForLegend.Add(value)
                                                             ChartSeries.Values.Add(value)
                                                         Else
-                                                            DataValuesForLegend.Add(value2)
-                                                            ChartSeries.Values.Add(value2)
+                                                            DataValuesForLegend.Add(rawValue)
+                                                            ChartSeries.Values.Add(rawValue)
                                                         End If
 
                                                     Catch ex As Exception
@@ -898,17 +899,17 @@ Partial Public Class OPCTrendControl
 
                                                 Try
                                                     ' Only averaged data re-reads the value here. Other
-                                                    ' modes reuse value and value2 as they were left.
+                                                    ' modes reuse value and rawValue as they were left.
                                                     If HistoryMode = 1 Then
                                                         Try
-                                                            value2 = UpdateTrendData(DataStartIndex + (VariableIndex * ValuesPerSample) + BufferSampleIndex)
+                                                            rawValue = UpdateTrendData(DataStartIndex + (VariableIndex * ValuesPerSample) + BufferSampleIndex)
 
-                                                            If value2 Is Nothing Then
+                                                            If rawValue Is Nothing Then
                                                                 NewBadValueAvail = True
                                                             Else
-                                                                If value2.GetType() Is GetType(Double) Or value2.GetType() Is GetType(Int32) Or value2.GetType() Is GetType(UInt32) Or value2.GetType() Is GetType(Byte) Or value2.GetType() Is GetType(SByte) Or value2.GetType() Is GetType(UInt16) Or value2.GetType() Is GetType(Int16) Or value2.GetType() Is GetType(UInt64) Or value2.GetType() Is GetType(Int64) Or value2.GetType() Is GetType(Single) Then
+                                                                If rawValue.GetType() Is GetType(Double) Or rawValue.GetType() Is GetType(Int32) Or rawValue.GetType() Is GetType(UInt32) Or rawValue.GetType() Is GetType(Byte) Or rawValue.GetType() Is GetType(SByte) Or rawValue.GetType() Is GetType(UInt16) Or rawValue.GetType() Is GetType(Int16) Or rawValue.GetType() Is GetType(UInt64) Or rawValue.GetType() Is GetType(Int64) Or rawValue.GetType() Is GetType(Single) Then
                                                                     NewGoodValueAvail = True
-                                                                    value = CDbl(value2)
+                                                                    value = CDbl(rawValue)
 
                                                                     If value <= Double.MinValue Then
                                                                         NewBadValueAvail = True
@@ -943,8 +944,8 @@ Partial Public Class OPCTrendControl
                                                                         DataValuesForLegend(i) = value
                                                                         ChartSeries.Values(i) = value
                                                                     Else
-                                                                        DataValuesForLegend(i) = value2
-                                                                        ChartSeries.Values(i) = value2
+                                                                        DataValuesForLegend(i) = rawValue
+                                                                        ChartSeries.Values(i) = rawValue
                                                                     End If
 
                                                                     VariablesUpdateRefreshNeeded = True
@@ -966,11 +967,11 @@ Partial Public Class OPCTrendControl
                                             If HistoryMode = 0 Or HistoryMode = 1 Then
                                                 ' History mode steps by the packet's own rate. Full
                                                 ' history takes each time from the data instead.
-                                                CurrentDateTime = CurrentDateTime.AddTicks((m_ChartParameters.ChartRates.SampleRate * 10000000))
+                                                CurrentDateTime = CurrentDateTime.AddTicks((m_ChartParameters.ChartRates.SampleRate * TimeSpan.TicksPerSecond))
                                             End If
 
                                             If HistoryMode = 3 Then
-                                                If Not m_ReturnFullHistorySelected Then CurrentDateTime = CurrentDateTime.AddTicks((NewSampleRate * 10000000))
+                                                If Not m_ReturnFullHistorySelected Then CurrentDateTime = CurrentDateTime.AddTicks((NewSampleRate * TimeSpan.TicksPerSecond))
                                             End If
 
                                             ' Live mode wraps around the ring, so it always reads
@@ -1017,9 +1018,9 @@ Partial Public Class OPCTrendControl
                                                     ' joined by single spaces. The value is the last one
                                                     ' processed for this pen, "?" when bad, and
                                                     ' formatted with LegendValueFormat when one is set.
-                                                    Legend = CType(m_Legend.Data.Items(TrendDataPenIndex), NLegendItemCellData)
+                                                    LegendCell = CType(m_Legend.Data.Items(TrendDataPenIndex), NLegendItemCellData)
 
-                                                    If Not Legend Is Nothing Then
+                                                    If Not LegendCell Is Nothing Then
 
                                                         If Not TempPen Is Nothing Then
                                                             Temp = ""
@@ -1043,7 +1044,7 @@ Partial Public Class OPCTrendControl
                                                                         Temp += value.ToString(TempPen.LegendValueFormat)
                                                                     End If
                                                                 Else
-                                                                    Temp += value2.ToString
+                                                                    Temp += rawValue.ToString
                                                                 End If
                                                             End If
 
@@ -1052,7 +1053,7 @@ Partial Public Class OPCTrendControl
                                                                 Temp += TempPen.Units
                                                             End If
 
-                                                            CType(Legend, NLegendTextCellData).Text = Temp
+                                                            LegendCell.Text = Temp
                                                         End If
 
                                                     End If
@@ -1074,8 +1075,8 @@ Partial Public Class OPCTrendControl
 
                             ' Save the time of the last updated sample
                             If VariablesUpdateRefreshNeeded Then
-                                ' The drift check at 275 compares the next averaged packet against
-                                ' this time.
+                                ' The drift check for averaged packets above compares the next one
+                                ' against this time.
                                 If HistoryMode = 0 Or HistoryMode = 1 Then CurNetworkNodeInfo.LastUpdateTrendDateTime = CurrentXDateTime
                             End If
 

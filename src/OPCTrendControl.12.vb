@@ -39,24 +39,24 @@ Partial Public Class OPCTrendControl
     Private Sub GetSyncValues()
         SyncLock colNetworkNodeInfo.SyncRoot
             Dim Enumerator As IDictionaryEnumerator = colNetworkNodeInfo.GetEnumerator
-            Dim testDictionary As DictionaryEntry
+            Dim entry As DictionaryEntry
             Dim NetworkNodeInfo As ClassNetworkNodeInfo
             While Enumerator.MoveNext
-                testDictionary = CType(Enumerator.Current, DictionaryEntry)
-                NetworkNodeInfo = CType(testDictionary.Value, ClassNetworkNodeInfo)
+                entry = CType(Enumerator.Current, DictionaryEntry)
+                NetworkNodeInfo = CType(entry.Value, ClassNetworkNodeInfo)
                 If NetworkNodeInfo.OPCSystemsVersion >= 17 Then
                     If NetworkNodeInfo.WaitingForSyncConnection = False Then
                         NetworkNodeInfo.WaitingForSyncConnection = True
-                        Dim newSyncValuesCallback As New DelSyncValuesFromNode(AddressOf Me.GetSyncValuesFromNode)
-                        Dim ar As IAsyncResult = newSyncValuesCallback.BeginInvoke(NetworkNodeInfo.NetworkNode, New AsyncCallback(AddressOf CallbackMethod), newSyncValuesCallback)
+                        Dim syncValuesDelegate As New DelSyncValuesFromNode(AddressOf Me.GetSyncValuesFromNode)
+                        syncValuesDelegate.BeginInvoke(NetworkNodeInfo.NetworkNode, New AsyncCallback(AddressOf SyncValuesFromNodeCompleted), syncValuesDelegate)
                     End If
                 End If
             End While
         End SyncLock
     End Sub
-    Private Sub CallbackMethod(ByVal ar As IAsyncResult)
-        Dim d As DelSyncValuesFromNode = CType(ar.AsyncState, DelSyncValuesFromNode)
-        Dim NetworkNode As String = d.EndInvoke(ar)
+    Private Sub SyncValuesFromNodeCompleted(ByVal ar As IAsyncResult)
+        Dim syncValuesDelegate As DelSyncValuesFromNode = CType(ar.AsyncState, DelSyncValuesFromNode)
+        Dim NetworkNode As String = syncValuesDelegate.EndInvoke(ar)
 
         SyncLock colNetworkNodeInfo.SyncRoot
             If colNetworkNodeInfo.Contains(NetworkNode) Then
@@ -159,10 +159,10 @@ Partial Public Class OPCTrendControl
         SyncLock m_NetworkNodesToRefresh.SyncRoot
             If m_NetworkNodesToRefresh.Count > 0 Then
                 Dim Enumerator As IDictionaryEnumerator = m_NetworkNodesToRefresh.GetEnumerator
-                Dim testDictionary As DictionaryEntry
+                Dim entry As DictionaryEntry
                 While Enumerator.MoveNext
-                    testDictionary = CType(Enumerator.Current, DictionaryEntry)
-                    RefreshAllChartDataFromNetworkNode(CType(testDictionary.Key, String), CType(testDictionary.Value, Boolean), CType(testDictionary.Value, Boolean))
+                    entry = CType(Enumerator.Current, DictionaryEntry)
+                    RefreshAllChartDataFromNetworkNode(CType(entry.Key, String), CType(entry.Value, Boolean), CType(entry.Value, Boolean))
                 End While
                 m_NetworkNodesToRefresh.Clear()
             End If
@@ -173,7 +173,7 @@ Partial Public Class OPCTrendControl
             m_LastWatchDogDateTime = Now()
             Exit Sub
         End If
-        Dim dateCurrent As Date
+        Dim dateStaleBefore As Date
         Dim watchDogTime As Integer
         Dim NetworkNodeInfo As ClassNetworkNodeInfo
         Dim i As Integer
@@ -199,12 +199,12 @@ Partial Public Class OPCTrendControl
             Exit Sub
         End If
         m_LastWatchDogDateTime = dateStart
-        dateCurrent = dateStart.AddSeconds(-watchDogRateSeconds)
+        dateStaleBefore = dateStart.AddSeconds(-watchDogRateSeconds)
         SyncLock colNetworkNodeInfo.SyncRoot
             For i = 0 To colNetworkNodeInfo.Count - 1
                 NetworkNodeInfo = CType(colNetworkNodeInfo.GetByIndex(i), ClassNetworkNodeInfo)
                 If Not NetworkNodeInfo Is Nothing Then
-                    If NetworkNodeInfo.LastUpdateDateTime < dateCurrent Then
+                    If NetworkNodeInfo.LastUpdateDateTime < dateStaleBefore Then
                         SyncLock colPendingOPCSystems.SyncRoot
                             If Not colPendingOPCSystems.Contains(NetworkNodeInfo.NetworkNode) Then
                                 If NetworkNodeInfo.WaitingForSyncConnection = False Then
@@ -366,10 +366,8 @@ Partial Public Class OPCTrendControl
 
         Dim rowCount As Integer
         Dim s As NLineSeries
-        Dim dataSteamContainerItems As ArrayList
+        Dim penValues As ArrayList
 
-        Dim newDateTime As DateTime
-        Dim valTime As Double
         Dim values(m_Chart.Series.Count) As Object
         Dim loopIndex As Integer
         Dim i As Integer
@@ -396,14 +394,12 @@ Partial Public Class OPCTrendControl
                         For loopIndex = 0 To m_DataValuesForLegendHashtable.Count - 1
                             If loopIndex = 0 Then
                                 s = CType(m_Chart.Series(0), NLineSeries)
-                                valTime = CType(CType(s, NXYScatterSeries).XValues(i), Double)
-                                newDateTime = DateTime.FromOADate(valTime)
-                                values(seriesIndex) = newDateTime
+                                values(seriesIndex) = DateTime.FromOADate(CType(s.XValues(i), Double))
                             End If
                             If m_DataValuesForLegendHashtable.Contains(loopIndex) Then
-                                dataSteamContainerItems = CType(m_DataValuesForLegendHashtable.Item(loopIndex), ArrayList)
-                                If dataSteamContainerItems.Count > i Then
-                                    values(seriesIndex + 1) = dataSteamContainerItems.Item(i)
+                                penValues = CType(m_DataValuesForLegendHashtable.Item(loopIndex), ArrayList)
+                                If penValues.Count > i Then
+                                    values(seriesIndex + 1) = penValues.Item(i)
                                 Else
                                     values(seriesIndex + 1) = Nothing
                                 End If
@@ -465,9 +461,7 @@ Partial Public Class OPCTrendControl
             m_constantLineDataCursor.Mode = ConstLineMode.Plane
             m_constantLineDataCursor.StrokeStyle.Pattern = LinePattern.Solid
             m_constantLineDataCursor.StrokeStyle.Color = Color.Blue
-            Dim lineWidths As New NLength(1)
-
-            m_constantLineDataCursor.StrokeStyle.Width = lineWidths
+            m_constantLineDataCursor.StrokeStyle.Width = New NLength(1)
             m_constantLineDataCursor.FillStyle = New NColorFillStyle(Color.Blue)
             m_constantLineDataCursor.FillStyle.SetTransparencyPercent(87)
 
@@ -482,9 +476,7 @@ Partial Public Class OPCTrendControl
             m_constantLineDataCursor2.Mode = ConstLineMode.Plane
             m_constantLineDataCursor2.StrokeStyle.Pattern = LinePattern.Solid
             m_constantLineDataCursor2.StrokeStyle.Color = Color.Red
-            Dim lineWidths As New NLength(1)
-
-            m_constantLineDataCursor2.StrokeStyle.Width = lineWidths
+            m_constantLineDataCursor2.StrokeStyle.Width = New NLength(1)
             m_constantLineDataCursor2.FillStyle = New NColorFillStyle(Color.Red)
             m_constantLineDataCursor2.FillStyle.SetTransparencyPercent(87)
 

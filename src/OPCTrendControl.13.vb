@@ -26,8 +26,6 @@ Partial Public Class OPCTrendControl
     Private Sub ContextMenuTrendWindow_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenuTrendWindow.Popup
         'Modify Context Menu for Runtime Mode
 
-        Dim _zoomEnabled As Boolean = True
-
         MenuItemHistory.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuHistory
 
         MenuItemModifyChart.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuModifyChart
@@ -87,9 +85,9 @@ Partial Public Class OPCTrendControl
         MenuItemZoom.Visible = Not m_zoomMode And m_ChartParameters.Toolbar.EnableRuntimeMenuZoom
 
         If m_zoomMode Then
-            ' _zoomEnabled is always True here, so UnZoom shows exactly when zoom mode is on and
-            ' EnableRuntimeMenuZoom is set; Zoom and UnZoom are never visible together.
-            MenuItemUnZoom.Visible = _zoomEnabled And m_ChartParameters.Toolbar.EnableRuntimeMenuZoom
+            ' UnZoom shows exactly when zoom mode is on and EnableRuntimeMenuZoom is set; Zoom
+            ' and UnZoom are never visible together.
+            MenuItemUnZoom.Visible = m_ChartParameters.Toolbar.EnableRuntimeMenuZoom
         Else
             MenuItemUnZoom.Visible = False
         End If
@@ -105,11 +103,11 @@ Partial Public Class OPCTrendControl
     Private Sub UnZoom()
         Dim _axis As NAxis
         Dim _axisID As Integer
-        Dim _overlayChart As NCartesianChart
+        Dim chartAsCartesian As NCartesianChart
         ' With Option Strict Off this narrows Charts(0) at run time; a non-Cartesian first chart
         ' throws InvalidCastException here.
-        _overlayChart = m_ChartControl.Charts(0)
-        _overlayChart.RangeSelections.Clear()
+        chartAsCartesian = m_ChartControl.Charts(0)
+        chartAsCartesian.RangeSelections.Clear()
 
         ' Turning paging off returns each primary axis to its full range.
         m_Chart.Axis(StandardAxis.PrimaryX).PagingView.Enabled = False

@@ -14,10 +14,10 @@ Partial Public Class OPCTrendControl
     Private Sub UpdateLegendFromDataCursorLocation()
         Dim i As Integer
         Dim n As Integer
-        Dim iPercentMin As Double = 0
-        Dim iPercentMax As Double = 1
+        Dim dblPageStartFraction As Double = 0
+        Dim dblPageEndFraction As Double = 1
 
-        Dim PassedValueDim As Object
+        Dim sampleValue As Object
 
         Dim bViewHasBeenPaged As Boolean = False
 
@@ -40,13 +40,12 @@ Partial Public Class OPCTrendControl
             Dim dtCursorDateTime As DateTime
             Try
                 If m_dataCursorModePrimary Then
-                    ' The marker value is an OLE Automation date in days. If the marker is of
-                    ' another type, or FromOADate rejects the value, the catch returns and the
-                    ' legend is left as it is.
-                    dtCursorDateTime = DateTime.FromOADate(DirectCast(m_constantLineDataCursor, Nevron.Chart.NValueAxisMarker).Value)
+                    ' The marker value is an OLE Automation date in days. If FromOADate rejects
+                    ' the value, the catch returns and the legend is left as it is.
+                    dtCursorDateTime = DateTime.FromOADate(m_constantLineDataCursor.Value)
 
                 Else
-                    dtCursorDateTime = DateTime.FromOADate(DirectCast(m_constantLineDataCursor2, Nevron.Chart.NValueAxisMarker).Value)
+                    dtCursorDateTime = DateTime.FromOADate(m_constantLineDataCursor2.Value)
                 End If
 
             Catch ex As Exception
@@ -59,27 +58,28 @@ Partial Public Class OPCTrendControl
                 If m_Chart.Axis(StandardAxis.PrimaryX).PagingView.Enabled Then
                     bViewHasBeenPaged = True
                     ' These are the fractions of the full view range where the visible page starts
-                    ' and ends. Example: view 0..100 with page 25..75 gives iPercentMin 0.25 and
-                    ' iPercentMax 0.75. A cursor halfway across the page then maps to 0.5 * 0.5 +
-                    ' 0.25 = 0.5 of the full data.
-                    iPercentMin = (m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
-                    iPercentMax = 1.0 - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                    ' and ends. Example: view 0..100 with page 25..75 gives dblPageStartFraction 0.25
+                    ' and dblPageEndFraction 0.75. A cursor halfway across the page then maps to
+                    ' 0.5 * 0.5 + 0.25 = 0.5 of the full data.
+                    dblPageStartFraction = (m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                    dblPageEndFraction = 1.0 - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
                 End If
             End If
 
             Dim dtBeginDateTime As DateTime
             Dim dtEndDateTime As DateTime
             If m_InHistoryMode Then
-                ' Without paging iPercentMin and iPercentMax are 0 and 1 and this window is the
-                ' whole time frame after m_LastXDateTimeMin; with paging it is the visible page.
-                dtBeginDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_HistoryTimeFrame * TimeSpan.TicksPerSecond * iPercentMin))
-                dtEndDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_HistoryTimeFrame * TimeSpan.TicksPerSecond * iPercentMax))
+                ' Without paging dblPageStartFraction and dblPageEndFraction are 0 and 1 and this
+                ' window is the whole time frame after m_LastXDateTimeMin; with paging it is the
+                ' visible page.
+                dtBeginDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_HistoryTimeFrame * TimeSpan.TicksPerSecond * dblPageStartFraction))
+                dtEndDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_HistoryTimeFrame * TimeSpan.TicksPerSecond * dblPageEndFraction))
             ElseIf m_InLoadTrendDataMode Then
-                dtBeginDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond * iPercentMin))
-                dtEndDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond * iPercentMax))
+                dtBeginDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond * dblPageStartFraction))
+                dtEndDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond * dblPageEndFraction))
             Else
-                dtBeginDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond * iPercentMin))
-                dtEndDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond * iPercentMax))
+                dtBeginDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond * dblPageStartFraction))
+                dtEndDateTime = m_LastXDateTimeMin.AddTicks(CLng(m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond * dblPageEndFraction))
             End If
 
             ' A cursor outside the current time frame leaves the legend unchanged and skips the
@@ -93,21 +93,21 @@ Partial Public Class OPCTrendControl
 
             Dim tsSpan As TimeSpan
             Dim tsDiff As TimeSpan
-            Dim iPercent As Double
+            Dim dblCursorFraction As Double
 
             tsSpan = dtEndDateTime.Subtract(dtBeginDateTime)
             tsDiff = dtCursorDateTime.Subtract(dtBeginDateTime)
             ' This is the fraction of the window where the cursor lies. The range checks above
             ' already keep it within 0..1, so the clamps only catch rounding.
-            iPercent = tsDiff.TotalSeconds / tsSpan.TotalSeconds
-            If iPercent < 0 Then
-                iPercent = 0
+            dblCursorFraction = tsDiff.TotalSeconds / tsSpan.TotalSeconds
+            If dblCursorFraction < 0 Then
+                dblCursorFraction = 0
             End If
-            If iPercent > 1 Then
-                iPercent = 1
+            If dblCursorFraction > 1 Then
+                dblCursorFraction = 1
             End If
 
-            Dim INT_DEFAULT_LOOKUP As Integer
+            Dim iSampleIndex As Integer
             If bViewHasBeenPaged Then
                 If m_InHistoryMode Then
                     If m_ReturnFullHistorySelected And m_ReturnFullHistorySampleCount > 1 Then
@@ -134,7 +134,7 @@ Partial Public Class OPCTrendControl
                             ' whose data runs from minute 10 to minute 90 gives a ratio of 0.8. A
                             ' cursor at 0.3 then becomes (0.3 - 0.1) / 0.8 = 0.25 of the samples.
                             dblRatioOfDates = tsSpanData.TotalMilliseconds / tsSpanHist.TotalMilliseconds
-                            dblMSpercent = (iPercent - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
+                            dblMSpercent = (dblCursorFraction - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
                             ' A cursor in the gap before the first returned sample clamps to 0,
                             ' and one after the last clamps to 1, so the nearest returned sample
                             ' is shown.
@@ -144,17 +144,17 @@ Partial Public Class OPCTrendControl
                             If dblMSpercent > 1 Then
                                 dblMSpercent = 1
                             End If
-                            INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * dblMSpercent + iPercentMin) * m_ReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(((dblPageEndFraction - dblPageStartFraction) * dblMSpercent + dblPageStartFraction) * m_ReturnFullHistorySampleCount)
 
 
                         Else
-                            INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * m_ReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(((dblPageEndFraction - dblPageStartFraction) * dblCursorFraction + dblPageStartFraction) * m_ReturnFullHistorySampleCount)
                         End If
                     Else
                         ' Without full history, the sample count comes from the time frame and the
                         ' sample rate, both in seconds. Example: 3600 s at 5 s per sample gives
                         ' 720. Full history with a single sample has no rate, and that sample is index 0.
-                        INT_DEFAULT_LOOKUP = If(m_ReturnFullHistorySelected, 0, CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * (m_HistoryTimeFrame / m_HistorySampleRate)))
+                        iSampleIndex = If(m_ReturnFullHistorySelected, 0, CInt(((dblPageEndFraction - dblPageStartFraction) * dblCursorFraction + dblPageStartFraction) * (m_HistoryTimeFrame / m_HistorySampleRate)))
                     End If
 
                 ElseIf m_InLoadTrendDataMode Then
@@ -176,25 +176,25 @@ Partial Public Class OPCTrendControl
                             tsSpanData = m_InLoadTrendDataReturnFullHistoryLastDate.Subtract(m_InLoadTrendDataReturnFullHistoryFirstDate)
 
                             dblRatioOfDates = tsSpanData.TotalMilliseconds / tsSpanHist.TotalMilliseconds
-                            dblMSpercent = (iPercent - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
+                            dblMSpercent = (dblCursorFraction - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
                             If dblMSpercent < 0 Then
                                 dblMSpercent = 0
                             End If
                             If dblMSpercent > 1 Then
                                 dblMSpercent = 1
                             End If
-                            INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * dblMSpercent + iPercentMin) * m_InLoadTrendDataReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(((dblPageEndFraction - dblPageStartFraction) * dblMSpercent + dblPageStartFraction) * m_InLoadTrendDataReturnFullHistorySampleCount)
 
 
                         Else
-                            INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * m_InLoadTrendDataReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(((dblPageEndFraction - dblPageStartFraction) * dblCursorFraction + dblPageStartFraction) * m_InLoadTrendDataReturnFullHistorySampleCount)
                         End If
                     Else
-                        INT_DEFAULT_LOOKUP = If(m_InLoadTrendDataReturnFullHistory, 0, CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)))
+                        iSampleIndex = If(m_InLoadTrendDataReturnFullHistory, 0, CInt(((dblPageEndFraction - dblPageStartFraction) * dblCursorFraction + dblPageStartFraction) * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)))
                     End If
 
                 Else
-                    INT_DEFAULT_LOOKUP = CInt(((iPercentMax - iPercentMin) * iPercent + iPercentMin) * (m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate))
+                    iSampleIndex = CInt(((dblPageEndFraction - dblPageStartFraction) * dblCursorFraction + dblPageStartFraction) * (m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate))
                 End If
 
 
@@ -217,24 +217,24 @@ Partial Public Class OPCTrendControl
                             tsSpanData = m_ReturnFullHistoryLastDate.Subtract(m_ReturnFullHistoryFirstDate)
 
                             dblRatioOfDates = tsSpanData.TotalMilliseconds / tsSpanHist.TotalMilliseconds
-                            dblMSpercent = (iPercent - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
+                            dblMSpercent = (dblCursorFraction - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
                             If dblMSpercent < 0 Then
                                 dblMSpercent = 0
                             End If
                             If dblMSpercent > 1 Then
                                 dblMSpercent = 1
                             End If
-                            INT_DEFAULT_LOOKUP = CInt(dblMSpercent * m_ReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(dblMSpercent * m_ReturnFullHistorySampleCount)
 
 
                         Else
                             ' CInt rounds to the nearest whole number, with halves going to even,
                             ' instead of truncating. So the cursor picks the closest sample, not
                             ' the one before it. Example: 0.5047 of 1000 samples gives index 505.
-                            INT_DEFAULT_LOOKUP = CInt(iPercent * m_ReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(dblCursorFraction * m_ReturnFullHistorySampleCount)
                         End If
                     Else
-                        INT_DEFAULT_LOOKUP = If(m_ReturnFullHistorySelected, 0, CInt(iPercent * (m_HistoryTimeFrame / m_HistorySampleRate)))
+                        iSampleIndex = If(m_ReturnFullHistorySelected, 0, CInt(dblCursorFraction * (m_HistoryTimeFrame / m_HistorySampleRate)))
                     End If
 
                 ElseIf m_InLoadTrendDataMode Then
@@ -255,60 +255,60 @@ Partial Public Class OPCTrendControl
                             tsSpanData = m_InLoadTrendDataReturnFullHistoryLastDate.Subtract(m_InLoadTrendDataReturnFullHistoryFirstDate)
 
                             dblRatioOfDates = tsSpanData.TotalMilliseconds / tsSpanHist.TotalMilliseconds
-                            dblMSpercent = (iPercent - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
+                            dblMSpercent = (dblCursorFraction - (tsSpanDifferenceBegin.TotalMilliseconds / tsSpanHist.TotalMilliseconds)) / (dblRatioOfDates)
                             If dblMSpercent < 0 Then
                                 dblMSpercent = 0
                             End If
                             If dblMSpercent > 1 Then
                                 dblMSpercent = 1
                             End If
-                            INT_DEFAULT_LOOKUP = CInt(dblMSpercent * m_InLoadTrendDataReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(dblMSpercent * m_InLoadTrendDataReturnFullHistorySampleCount)
 
 
                         Else
-                            INT_DEFAULT_LOOKUP = CInt(iPercent * m_InLoadTrendDataReturnFullHistorySampleCount)
+                            iSampleIndex = CInt(dblCursorFraction * m_InLoadTrendDataReturnFullHistorySampleCount)
                         End If
                     Else
-                        INT_DEFAULT_LOOKUP = If(m_InLoadTrendDataReturnFullHistory, 0, CInt(iPercent * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)))
+                        iSampleIndex = If(m_InLoadTrendDataReturnFullHistory, 0, CInt(dblCursorFraction * (m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)))
                     End If
 
                 Else
-                    INT_DEFAULT_LOOKUP = CInt(iPercent * (m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate))
+                    iSampleIndex = CInt(dblCursorFraction * (m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate))
                 End If
 
             End If
             ' In full history the upper bound is count - 1, the last list position. Otherwise time
             ' frame / sample rate itself is allowed, so 720 passes in the 3600 s / 5 s example.
             ' Shorter lists are caught later by the Count checks before each read.
-            If INT_DEFAULT_LOOKUP < 0 Then
-                INT_DEFAULT_LOOKUP = 0
+            If iSampleIndex < 0 Then
+                iSampleIndex = 0
             End If
             If m_InHistoryMode Then
                 If m_ReturnFullHistorySelected Then
-                    If INT_DEFAULT_LOOKUP >= m_ReturnFullHistorySampleCount Then
-                        INT_DEFAULT_LOOKUP = m_ReturnFullHistorySampleCount - 1
+                    If iSampleIndex >= m_ReturnFullHistorySampleCount Then
+                        iSampleIndex = m_ReturnFullHistorySampleCount - 1
                     End If
                 Else
-                    If INT_DEFAULT_LOOKUP > m_HistoryTimeFrame / m_HistorySampleRate Then
-                        INT_DEFAULT_LOOKUP = CInt(m_HistoryTimeFrame / m_HistorySampleRate)
+                    If iSampleIndex > m_HistoryTimeFrame / m_HistorySampleRate Then
+                        iSampleIndex = CInt(m_HistoryTimeFrame / m_HistorySampleRate)
                     End If
                 End If
 
 
             ElseIf m_InLoadTrendDataMode Then
                 If m_InLoadTrendDataReturnFullHistory Then
-                    If INT_DEFAULT_LOOKUP >= m_InLoadTrendDataReturnFullHistorySampleCount Then
-                        INT_DEFAULT_LOOKUP = m_InLoadTrendDataReturnFullHistorySampleCount - 1
+                    If iSampleIndex >= m_InLoadTrendDataReturnFullHistorySampleCount Then
+                        iSampleIndex = m_InLoadTrendDataReturnFullHistorySampleCount - 1
                     End If
                 Else
-                    If INT_DEFAULT_LOOKUP > m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate Then
-                        INT_DEFAULT_LOOKUP = CInt(m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)
+                    If iSampleIndex > m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate Then
+                        iSampleIndex = CInt(m_LoadTrendDataTimeFrame / m_InLoadTrendDataSampleRate)
                     End If
                 End If
 
             Else
-                If INT_DEFAULT_LOOKUP > m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate Then
-                    INT_DEFAULT_LOOKUP = CInt(m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate)
+                If iSampleIndex > m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate Then
+                    iSampleIndex = CInt(m_ChartParameters.ChartRates.TimeFrame / m_ChartParameters.ChartRates.SampleRate)
                 End If
             End If
             If True Then
@@ -334,32 +334,32 @@ Partial Public Class OPCTrendControl
                     BaseSeries = DirectCast(m_Chart.Series(0), Nevron.Chart.NLineSeries)
                     ' Returning here also skips the chart refresh, so the legend keeps its
                     ' previous text.
-                    If BaseSeries.XValues.Count <= INT_DEFAULT_LOOKUP Then
+                    If BaseSeries.XValues.Count <= iSampleIndex Then
                         Return
                     End If
                     ' Series 0 holds X values as OLE Automation dates. In history mode the time
                     ' shown is that of the sample actually found at the index.
-                    X = CDbl(BaseSeries.XValues(INT_DEFAULT_LOOKUP))
+                    X = CDbl(BaseSeries.XValues(iSampleIndex))
                     dtSelectedDateTime = DateTime.FromOADate(X)
                     If bViewHasBeenPaged Then
                         tsSpan2 = m_HistoryEndDateTime.Subtract(m_HistoryStartDateTime)
                         iMSLowerRange = tsSpan2.TotalMilliseconds
-                        iMSUpperRange = (iPercentMax - iPercentMin) * iMSLowerRange
-                        dtBeginDateTime = m_HistoryStartDateTime.AddMilliseconds(iMSLowerRange * iPercentMin)
+                        iMSUpperRange = (dblPageEndFraction - dblPageStartFraction) * iMSLowerRange
+                        dtBeginDateTime = m_HistoryStartDateTime.AddMilliseconds(iMSLowerRange * dblPageStartFraction)
                         tsSpan2UpperRange = dtSelectedDateTime.Subtract(dtBeginDateTime)
                         iMSCurr = tsSpan2UpperRange.TotalMilliseconds
-                        iPercent = iMSCurr / iMSUpperRange
+                        dblCursorFraction = iMSCurr / iMSUpperRange
 
                     Else
                         tsSpan2 = m_HistoryEndDateTime.Subtract(m_HistoryStartDateTime)
                         tsSpan2UpperRange = dtSelectedDateTime.Subtract(m_HistoryStartDateTime)
-                        iPercent = tsSpan2UpperRange.TotalMilliseconds / tsSpan2.TotalMilliseconds
+                        dblCursorFraction = tsSpan2UpperRange.TotalMilliseconds / tsSpan2.TotalMilliseconds
                     End If
-                    If iPercent < 0 Then
-                        iPercent = 0
+                    If dblCursorFraction < 0 Then
+                        dblCursorFraction = 0
                     End If
-                    If iPercent > 1 Then
-                        iPercent = 1
+                    If dblCursorFraction > 1 Then
+                        dblCursorFraction = 1
                     End If
                 ElseIf m_InLoadTrendDataMode Then
                     If m_InLoadTrendDataReturnFullHistory Then
@@ -368,43 +368,43 @@ Partial Public Class OPCTrendControl
                             Return
                         End If
                         BaseSeries = DirectCast(m_Chart.Series(0), Nevron.Chart.NLineSeries)
-                        If BaseSeries.XValues.Count <= INT_DEFAULT_LOOKUP Then
+                        If BaseSeries.XValues.Count <= iSampleIndex Then
                             Return
                         End If
-                        X = CDbl(BaseSeries.XValues(INT_DEFAULT_LOOKUP))
+                        X = CDbl(BaseSeries.XValues(iSampleIndex))
                         dtSelectedDateTime = DateTime.FromOADate(X)
                         If bViewHasBeenPaged Then
                             tsSpan2LowerRange = m_LoadTrendDataEndDateTime.Subtract(m_LoadTrendDataStartDateTime)
 
                             iMSLowerRange = tsSpan2LowerRange.TotalMilliseconds
-                            iMSUpperRange = (iPercentMax - iPercentMin) * iMSLowerRange
-                            dtBeginDateTime = m_LoadTrendDataStartDateTime.AddMilliseconds(iMSLowerRange * iPercentMin)
+                            iMSUpperRange = (dblPageEndFraction - dblPageStartFraction) * iMSLowerRange
+                            dtBeginDateTime = m_LoadTrendDataStartDateTime.AddMilliseconds(iMSLowerRange * dblPageStartFraction)
                             tsSpan2UpperRange = dtSelectedDateTime.Subtract(dtBeginDateTime)
                             iMSCurr = tsSpan2UpperRange.TotalMilliseconds
-                            iPercent = iMSCurr / iMSUpperRange
+                            dblCursorFraction = iMSCurr / iMSUpperRange
 
                         Else
                             tsSpan2LowerRange = m_LoadTrendDataEndDateTime.Subtract(m_LoadTrendDataStartDateTime)
                             tsSpan2UpperRange = dtSelectedDateTime.Subtract(m_LoadTrendDataStartDateTime)
-                            iPercent = tsSpan2UpperRange.TotalMilliseconds / tsSpan2LowerRange.TotalMilliseconds
+                            dblCursorFraction = tsSpan2UpperRange.TotalMilliseconds / tsSpan2LowerRange.TotalMilliseconds
                         End If
-                        If iPercent < 0 Then
-                            iPercent = 0
+                        If dblCursorFraction < 0 Then
+                            dblCursorFraction = 0
                         End If
-                        If iPercent > 1 Then
-                            iPercent = 1
+                        If dblCursorFraction > 1 Then
+                            dblCursorFraction = 1
                         End If
                     Else
 
                         ' Without full history the time is computed instead of read. Example:
                         ' index 12 at 5 s per sample is 60 s after m_LastXDateTimeMin.
-                        dtSelectedDateTime = m_LastXDateTimeMin.AddTicks(CLng(INT_DEFAULT_LOOKUP * m_InLoadTrendDataSampleRate * TimeSpan.TicksPerSecond))
+                        dtSelectedDateTime = m_LastXDateTimeMin.AddTicks(CLng(iSampleIndex * m_InLoadTrendDataSampleRate * TimeSpan.TicksPerSecond))
 
                     End If
 
 
                 Else
-                    dtSelectedDateTime = m_LastXDateTimeMin.AddTicks(CLng(INT_DEFAULT_LOOKUP * m_ChartParameters.ChartRates.SampleRate * TimeSpan.TicksPerSecond))
+                    dtSelectedDateTime = m_LastXDateTimeMin.AddTicks(CLng(iSampleIndex * m_ChartParameters.ChartRates.SampleRate * TimeSpan.TicksPerSecond))
                 End If
 
                 Dim legendItem As Nevron.Chart.NLegendItemCellData
@@ -435,59 +435,59 @@ Partial Public Class OPCTrendControl
                         End If
                         m_LastLegendText2(0) = dtSelectedDateTime.ToString(m_ChartParameters.XAxis.DateTimeFormat)
                     End If
-                    DirectCast(legendItem, Nevron.Chart.NLegendTextCellData).Text = legendText
+                    legendItem.Text = legendText
 
 
                 End If
 
-                Dim tag As ClassNetworkNodeInfo
-                Dim taghistory As ClassHistoryNetworkNodeInfo
-                Dim iMaxTagIndex As Integer
+                Dim nodeInfo As ClassNetworkNodeInfo
+                Dim historyNodeInfo As ClassHistoryNetworkNodeInfo
+                Dim iNodeCount As Integer
                 If m_InHistoryMode Then
-                    iMaxTagIndex = colHistoryNetworkNodeInfo.Count()
+                    iNodeCount = colHistoryNetworkNodeInfo.Count()
                 ElseIf m_InLoadTrendDataMode Then
-                    iMaxTagIndex = m_LoadTrendDataPenIndexesArray.GetLength(0)
+                    iNodeCount = m_LoadTrendDataPenIndexesArray.GetLength(0)
                 Else
-                    iMaxTagIndex = colNetworkNodeInfo.Count()
+                    iNodeCount = colNetworkNodeInfo.Count()
                 End If
                 Dim iMaxPenIndexes As Integer
-                Dim bValidTagIndex As Boolean
+                Dim bValidNode As Boolean
                 Dim PenIndexes() As Integer
-                For n = 0 To iMaxTagIndex - 1
-                    bValidTagIndex = False
-                    If m_InHistoryMode Then ' get PenIndexes from History Tag Container
-                        taghistory = DirectCast(colHistoryNetworkNodeInfo.GetByIndex(n), ClassHistoryNetworkNodeInfo)
-                        If taghistory Is Nothing Then
+                For n = 0 To iNodeCount - 1
+                    bValidNode = False
+                    If m_InHistoryMode Then ' get PenIndexes from historyNodeInfo
+                        historyNodeInfo = DirectCast(colHistoryNetworkNodeInfo.GetByIndex(n), ClassHistoryNetworkNodeInfo)
+                        If historyNodeInfo Is Nothing Then
                         Else
-                            bValidTagIndex = True
+                            bValidNode = True
                         End If
-                        tag = Nothing
+                        nodeInfo = Nothing
 
                     ElseIf m_InLoadTrendDataMode Then ' get pen index from load trend data array 
                         ' Each element of m_LoadTrendDataPenIndexesArray is itself an Integer
                         ' array of pen indexes.
                         PenIndexes = DirectCast(m_LoadTrendDataPenIndexesArray(n), Integer())
-                        bValidTagIndex = True
-                        taghistory = Nothing
-                        tag = Nothing
+                        bValidNode = True
+                        historyNodeInfo = Nothing
+                        nodeInfo = Nothing
 
-                    Else ' get PenIndexes from Tag Container
-                        tag = DirectCast(colNetworkNodeInfo.GetByIndex(n), ClassNetworkNodeInfo)
-                        If tag Is Nothing Then
+                    Else ' get PenIndexes from nodeInfo
+                        nodeInfo = DirectCast(colNetworkNodeInfo.GetByIndex(n), ClassNetworkNodeInfo)
+                        If nodeInfo Is Nothing Then
                         Else
-                            bValidTagIndex = True
+                            bValidNode = True
                         End If
-                        taghistory = Nothing
+                        historyNodeInfo = Nothing
 
                     End If
 
-                    If bValidTagIndex Then
+                    If bValidNode Then
                         If m_InHistoryMode Then
-                            iMaxPenIndexes = taghistory.PenIndexes.GetLength(0)
+                            iMaxPenIndexes = historyNodeInfo.PenIndexes.GetLength(0)
                         ElseIf m_InLoadTrendDataMode Then
                             iMaxPenIndexes = PenIndexes.GetLength(0)
                         Else
-                            iMaxPenIndexes = tag.PenIndexes.GetLength(0)
+                            iMaxPenIndexes = nodeInfo.PenIndexes.GetLength(0)
                         End If
 
                         ' The lock is held across all pens of this entry. A writer that locks the
@@ -497,34 +497,34 @@ Partial Public Class OPCTrendControl
                             For i = 0 To iMaxPenIndexes - 1
                                 Dim iPenIndex As Integer 'Save time by temporary storing this value
                                 If m_InHistoryMode Then
-                                    iPenIndex = taghistory.PenIndexes(i)
+                                    iPenIndex = historyNodeInfo.PenIndexes(i)
                                 ElseIf m_InLoadTrendDataMode Then
                                     iPenIndex = PenIndexes(i)
                                 Else
-                                    iPenIndex = tag.PenIndexes(i)
+                                    iPenIndex = nodeInfo.PenIndexes(i)
                                 End If
                                 ' Pen indexes are 1-based, and anything below 1 is skipped.
                                 If iPenIndex > 0 Then
-                                    Dim pval As ClassPen
-                                    Dim bIsSQLNULLSample As Boolean
+                                    Dim legendPen As ClassPen
+                                    Dim bIsMissingSample As Boolean
                                     Dim alValues As ArrayList
 
                                     ' "?" is shown when the pen has no value list, when the index
                                     ' is past the end of its list, or when the stored sample is
                                     ' Nothing.
-                                    bIsSQLNULLSample = True
+                                    bIsMissingSample = True
                                     ' Keys are boxed Integers, and Hashtable matches keys with
                                     ' Equals. A value list stored under a key of another numeric
                                     ' type, such as a Long, is not found, and the pen shows "?".
-                                    If m_DataValuesForLegendHashtable.Contains(CObj(iPenIndex - 1)) Then
+                                    If m_DataValuesForLegendHashtable.Contains(iPenIndex - 1) Then
 
-                                        alValues = DirectCast(m_DataValuesForLegendHashtable.Item(CObj(iPenIndex - 1)), ArrayList)
+                                        alValues = DirectCast(m_DataValuesForLegendHashtable.Item(iPenIndex - 1), ArrayList)
                                         ' The Array List start at element 0
-                                        If INT_DEFAULT_LOOKUP < alValues.Count Then
-                                            PassedValueDim = alValues.Item(INT_DEFAULT_LOOKUP)
-                                            If PassedValueDim Is Nothing Then
+                                        If iSampleIndex < alValues.Count Then
+                                            sampleValue = alValues.Item(iSampleIndex)
+                                            If sampleValue Is Nothing Then
                                             Else
-                                                bIsSQLNULLSample = False
+                                                bIsMissingSample = False
                                             End If
                                         End If
 
@@ -538,21 +538,21 @@ Partial Public Class OPCTrendControl
                                                 ' In load trend mode pens come from
                                                 ' m_LoadTrendDataPens. The Show flags still come
                                                 ' from m_ChartParameters.Legend.
-                                                pval = m_LoadTrendDataPens(iPenIndex - 1)
+                                                legendPen = m_LoadTrendDataPens(iPenIndex - 1)
                                             Else
-                                                pval = m_ChartParameters.Pens(iPenIndex - 1)
+                                                legendPen = m_ChartParameters.Pens(iPenIndex - 1)
                                             End If
 
-                                            If Not pval Is Nothing Then
+                                            If Not legendPen Is Nothing Then
                                                 legendText = ""
                                                 If m_ChartParameters.Legend.ShowTagNames Then
-                                                    legendText = pval.TagPath
+                                                    legendText = legendPen.TagPath
                                                 End If
                                                 If m_ChartParameters.Legend.ShowDescriptions Then
                                                     If legendText.Length > 0 Then
                                                         legendText = legendText + " "
                                                     End If
-                                                    legendText = legendText + pval.Description
+                                                    legendText = legendText + legendPen.Description
                                                 End If
                                                 If m_ChartParameters.Legend.ShowValues Then
                                                     If m_dataCursorModePrimary Then
@@ -587,7 +587,7 @@ Partial Public Class OPCTrendControl
                                                     End If
 
 
-                                                    If bIsSQLNULLSample Then
+                                                    If bIsMissingSample Then
                                                         legendText = legendText + "?"
                                                         If m_dataCursorModePrimary Then
                                                             m_LastLegendText(iPenIndex) = "?"
@@ -600,9 +600,9 @@ Partial Public Class OPCTrendControl
                                                         ' LegendValueFormat. An empty format falls back to
                                                         ' Double.ToString in the current culture, and values
                                                         ' of other types use their own ToString.
-                                                        If PassedValueDim.GetType Is GetType(Double) Then
-                                                            Dim d As Double = CDbl(PassedValueDim)
-                                                            If pval.LegendValueFormat = "" Then
+                                                        If sampleValue.GetType Is GetType(Double) Then
+                                                            Dim d As Double = CDbl(sampleValue)
+                                                            If legendPen.LegendValueFormat = "" Then
                                                                 legendText = legendText + d.ToString
                                                                 If m_dataCursorModePrimary Then
                                                                     m_LastLegendText(iPenIndex) = d.ToString
@@ -611,28 +611,28 @@ Partial Public Class OPCTrendControl
                                                                 End If
                                                             Else
 
-                                                                legendText = legendText + d.ToString(pval.LegendValueFormat)
+                                                                legendText = legendText + d.ToString(legendPen.LegendValueFormat)
 
                                                                 If m_dataCursorModePrimary Then
-                                                                    m_LastLegendText(iPenIndex) = d.ToString(pval.LegendValueFormat)
+                                                                    m_LastLegendText(iPenIndex) = d.ToString(legendPen.LegendValueFormat)
 
                                                                 Else
-                                                                    m_LastLegendText2(iPenIndex) = d.ToString(pval.LegendValueFormat)
+                                                                    m_LastLegendText2(iPenIndex) = d.ToString(legendPen.LegendValueFormat)
                                                                 End If
                                                             End If
 
                                                         Else
-                                                            legendText = legendText + PassedValueDim.ToString
+                                                            legendText = legendText + sampleValue.ToString
                                                             If m_dataCursorModePrimary Then
-                                                                m_LastLegendText(iPenIndex) = PassedValueDim.ToString
+                                                                m_LastLegendText(iPenIndex) = sampleValue.ToString
 
                                                             Else
-                                                                m_LastLegendText2(iPenIndex) = PassedValueDim.ToString
+                                                                m_LastLegendText2(iPenIndex) = sampleValue.ToString
 
                                                             End If
                                                         End If
 
-                                                    End If 'bIsSQLNULLSample
+                                                    End If 'bIsMissingSample
 
                                                     ' With both cursors on, the secondary cursor's last
                                                     ' value for this pen is appended after the
@@ -654,9 +654,9 @@ Partial Public Class OPCTrendControl
                                                     If legendText.Length > 0 Then
                                                         legendText = legendText + " "
                                                     End If
-                                                    legendText = legendText + pval.Units
+                                                    legendText = legendText + legendPen.Units
                                                 End If
-                                                DirectCast(legendItem, Nevron.Chart.NLegendTextCellData).Text = legendText
+                                                legendItem.Text = legendText
                                             End If
 
                                         End If
@@ -667,7 +667,7 @@ Partial Public Class OPCTrendControl
                             Next i
                         End SyncLock
 
-                    End If 'bValidTagIndex
+                    End If 'bValidNode
                 Next n
             End If
             m_ChartControl.Refresh()
@@ -719,7 +719,7 @@ Partial Public Class OPCTrendControl
                 If m_CustomAxisIDArray.GetLength(0) > 0 Then
                     Dim iIndex As Integer
                     For Each iIndex In m_CustomAxisIDArray
-                        axis = m_Chart.Axes.GetAxis(CType(iIndex, Integer))
+                        axis = m_Chart.Axes.GetAxis(iIndex)
                         axis.PagingView = New Nevron.Chart.NNumericAxisPagingView()
                     Next iIndex
                 End If
@@ -748,9 +748,8 @@ Partial Public Class OPCTrendControl
             If m_ChartParameters.YAxis.ScaleMode = YAxisScaleModeTypes.PercentOfPenRanges Then
                 If m_CustomAxisIDArray.GetLength(0) > 0 Then
                     Dim iIndex As Integer
-                    Dim exCatch As Exception
                     For Each iIndex In m_CustomAxisIDArray
-                        axis = m_Chart.Axes.GetAxis(CType(iIndex, Integer))
+                        axis = m_Chart.Axes.GetAxis(iIndex)
                         '' Initialize range selection parameters
                         rangeSelection = New Nevron.Chart.NRangeSelection()
 
@@ -764,11 +763,10 @@ Partial Public Class OPCTrendControl
                         rangeSelection.VerticalAxisValueSnapMode = Nevron.Chart.AxisValueSnapMode.DoNotSnap
 
                         ' A failed Add for one axis is caught, so the remaining axes still get
-                        ' their selections. The exception is kept in exCatch and not rethrown.
+                        ' their selections.
                         Try
                             chartAsCartesian.RangeSelections.Add(rangeSelection)
                         Catch ex As Exception
-                            exCatch = ex
                         End Try
                     Next iIndex
                 End If
@@ -790,9 +788,7 @@ Partial Public Class OPCTrendControl
 
             ' Select the chart
             m_ChartControl.Controller.Selection.Add(m_Chart)
-            Dim xScroll As Nevron.Chart.WinForm.NAxisScrollTool
-            xScroll = New Nevron.Chart.WinForm.NAxisScrollTool
-            m_ChartControl.Controller.Tools.Add(xScroll)
+            m_ChartControl.Controller.Tools.Add(New Nevron.Chart.WinForm.NAxisScrollTool())
             m_ChartControl.Controller.Tools.Add(m_DataZoomTool)
         Catch exCatch As Exception
             Return
@@ -912,8 +908,7 @@ Partial Public Class OPCTrendControl
         Dim bytes(15) As Byte
         Dim rng As System.Security.Cryptography.RNGCryptoServiceProvider = New System.Security.Cryptography.RNGCryptoServiceProvider()
         rng.GetBytes(bytes)
-        Dim TempGuid As New Guid(bytes)
-        m_InstanceGUID = TempGuid.ToString()
+        m_InstanceGUID = New Guid(bytes).ToString()
     End Sub
 
 End Class

@@ -438,7 +438,7 @@ Partial Public Class OPCTrendControl
                     ViewDataGrid()
                 Case "ReturnAllData"
                     ' Copies the custom history setting into m_ReturnFullHistory. This case is the
-                    ' only place shown that keeps the two in step.
+                    ' only place that copies ReturnAllData into m_ReturnFullHistory.
                     m_ReturnFullHistory = m_ChartParameters.CustomHistorySelect.ReturnAllData
 
             End Select
