@@ -51,13 +51,11 @@ Friend Class ClassPendingGetOPCSystemsAsync
         RegClientChannel()
 
         Try
-            Dim iar As IAsyncResult
-
-            Dim u As String = "tcp://" & NetworkNode & ":58723/OPC Systems Interface"
-            Dim ocm As New OpenMethod(AddressOf Activator.GetObject)
+            Dim url As String = "tcp://" & NetworkNode & ":58723/OPC Systems Interface"
+            Dim openCall As New OpenMethod(AddressOf Activator.GetObject)
             ' Activator.GetObject runs on a thread-pool thread, and OpenComplete runs there too.
             ' Until it finishes, Done stays False.
-            iar = ocm.BeginInvoke(GetType(IOPCSystems), u, AddressOf OpenComplete, ocm)
+            openCall.BeginInvoke(GetType(IOPCSystems), url, AddressOf OpenComplete, openCall)
         Catch ex As System.Exception
             tempFailed = True
         End Try
@@ -68,11 +66,11 @@ Friend Class ClassPendingGetOPCSystemsAsync
     Public Delegate Function OpenMethod(ByVal type As Type, ByVal url As String) As Object
 
     Private Sub OpenComplete(ByVal ar As IAsyncResult)
-        Dim oc As OpenMethod = CType(ar.AsyncState, OpenMethod)
+        Dim openCall As OpenMethod = CType(ar.AsyncState, OpenMethod)
         Dim iopcsystemstemp As OPCSystemsInterface.IOPCSystems
         ' Calling EndInvoke they unbox and AddRef the Obj or Proxy.
         Try
-            iopcsystemstemp = CType(oc.EndInvoke(ar), IOPCSystems)
+            iopcsystemstemp = CType(openCall.EndInvoke(ar), IOPCSystems)
         Catch ex As Exception
             ' The lookup failed; this runs on a pool thread, so the failure is reported through Done.
             m_Done = True

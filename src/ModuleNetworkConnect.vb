@@ -14,18 +14,18 @@ Module ModuleNetworkConnect
 
     Friend Sub RegClientChannel()
         If m_Channel Is Nothing Then
-            Dim bfsp As BinaryServerFormatterSinkProvider
-            Dim tcpprop As IDictionary
+            Dim serverSinkProvider As BinaryServerFormatterSinkProvider
+            Dim channelProperties As IDictionary
             Try
-                bfsp = New BinaryServerFormatterSinkProvider()
+                serverSinkProvider = New BinaryServerFormatterSinkProvider()
 
                 ' Low: the service's calls back to this client carry only plain data.
-                bfsp.TypeFilterLevel = System.Runtime.Serialization.Formatters.TypeFilterLevel.Low
+                serverSinkProvider.TypeFilterLevel = System.Runtime.Serialization.Formatters.TypeFilterLevel.Low
 
-                tcpprop = New Hashtable()
-                tcpprop.Add("port", 0)
+                channelProperties = New Hashtable()
+                channelProperties.Add("port", 0)
                 ' sets the smallest available port for the TcpChannel
-                m_Channel = New TcpChannel(tcpprop, Nothing, bfsp)
+                m_Channel = New TcpChannel(channelProperties, Nothing, serverSinkProvider)
             Catch ex As Exception
 
             End Try
@@ -49,7 +49,7 @@ Module ModuleNetworkConnect
         'The values assigned to "nDomain" was found by testing against the Microsoft
         'Network COM components
 
-        Dim nDomain As Integer = CInt(33554435)
+        Dim nDomain As Integer = 33554435
 
         nCount = 0
         uintCode = Convert.ToUInt32(nDomain)
@@ -77,12 +77,10 @@ Module ModuleNetworkConnect
 
     Private Sub CreateNewGUIDForOPCBrowsing()
         Dim bGuid(15) As Byte
-        Dim rincrypt As New RNGCryptoServiceProvider
-        Dim guidnew As System.Guid
+        Dim rng As New RNGCryptoServiceProvider
 
-        rincrypt.GetBytes(bGuid)
-        guidnew = New System.Guid(bGuid)
+        rng.GetBytes(bGuid)
 
-        m_InstanceGUIDForOPCBrowsing = guidnew.ToString()
+        m_InstanceGUIDForOPCBrowsing = New System.Guid(bGuid).ToString()
     End Sub
 End Module

@@ -397,10 +397,10 @@ Partial Public Class OPCTrendControl
                         ' Without full history, sample n is taken to lie n sample periods after
                         ' m_LastXDateTimeMin. The rate is in seconds at 10,000,000 ticks each.
                         ' Example: index 30 at 2 s gives 60 s after the minimum.
-                        CurrentDateTime = m_LastXDateTimeMin.AddTicks(CLng(LineDataSample * m_InLoadTrendDataSampleRate * 10000000.0))
+                        CurrentDateTime = m_LastXDateTimeMin.AddTicks(CLng(LineDataSample * m_InLoadTrendDataSampleRate * TimeSpan.TicksPerSecond))
                     End If
                 Else
-                    CurrentDateTime = m_LastXDateTimeMin.AddTicks(CLng(LineDataSample * m_ChartParameters.ChartRates.SampleRate * 10000000.0))
+                    CurrentDateTime = m_LastXDateTimeMin.AddTicks(CLng(LineDataSample * m_ChartParameters.ChartRates.SampleRate * TimeSpan.TicksPerSecond))
                 End If
             End If
 
@@ -449,8 +449,8 @@ Partial Public Class OPCTrendControl
             Dim ExistsOn As Boolean
             Dim PenIndexesCount As Integer
             Dim MustShowQuestionMark As Boolean = False
-            Dim TemplateTreeNodeArrayAsVariant As Object
-            Dim MissingData As Object = Nothing
+            Dim PenLegendValues As Object
+            Dim SampleValue As Object = Nothing
 
             Dim LoadTrendDataPenIndexes() As Integer = Nothing
 
@@ -510,10 +510,10 @@ Partial Public Class OPCTrendControl
                                 ' at exactly this sample index.
                                 MustShowQuestionMark = True
                                 If m_DataValuesForLegendHashtable.Contains(PenIndex - 1) Then
-                                    TemplateTreeNodeArrayAsVariant = m_DataValuesForLegendHashtable(PenIndex - 1)
-                                    If LineDataSample < CType(TemplateTreeNodeArrayAsVariant, ArrayList).Count Then
-                                        MissingData = CType(TemplateTreeNodeArrayAsVariant, ArrayList).Item(LineDataSample)
-                                        If MissingData IsNot Nothing Then
+                                    PenLegendValues = m_DataValuesForLegendHashtable(PenIndex - 1)
+                                    If LineDataSample < CType(PenLegendValues, ArrayList).Count Then
+                                        SampleValue = CType(PenLegendValues, ArrayList).Item(LineDataSample)
+                                        If SampleValue IsNot Nothing Then
                                             MustShowQuestionMark = False
                                         End If
                                     End If
@@ -573,12 +573,12 @@ Partial Public Class OPCTrendControl
                                                     End If
                                                 Else
                                                     ' A value is only reached here when
-                                                    ' MustShowQuestionMark is False, so MissingData is
+                                                    ' MustShowQuestionMark is False, so SampleValue is
                                                     ' not Nothing. Doubles use the pen's
                                                     ' LegendValueFormat, or default formatting when it
                                                     ' is empty; any other type uses ToString.
-                                                    If MissingData.GetType Is GetType(System.Double) Then
-                                                        DateDiff = CDbl(MissingData)
+                                                    If SampleValue.GetType Is GetType(System.Double) Then
+                                                        DateDiff = CDbl(SampleValue)
                                                         If aPen.LegendValueFormat = "" Then
                                                             strLegend = strLegend & DateDiff.ToString
                                                             If m_dataCursorModePrimary Then
@@ -595,11 +595,11 @@ Partial Public Class OPCTrendControl
                                                             End If
                                                         End If
                                                     Else
-                                                        strLegend = strLegend & MissingData.ToString
+                                                        strLegend = strLegend & SampleValue.ToString
                                                         If m_dataCursorModePrimary Then
-                                                            m_LastLegendText(PenIndex) = MissingData.ToString
+                                                            m_LastLegendText(PenIndex) = SampleValue.ToString
                                                         Else
-                                                            m_LastLegendText2(PenIndex) = MissingData.ToString
+                                                            m_LastLegendText2(PenIndex) = SampleValue.ToString
                                                         End If
                                                     End If
                                                 End If

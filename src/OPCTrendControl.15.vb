@@ -430,13 +430,13 @@ Partial Public Class OPCTrendControl
 			colHistoryNetworkNodeInfo.Clear()
 
 			Dim serie As NLineSeries
-			' Every series is treated as an NLineSeries and cast to NXYScatterSeries, so any other
+			' Every series is treated as an NLineSeries, so any other
 			' series type in the chart throws here. X values are cleared together with Y values so
 			' both stay the same length.
 			For Each serie In m_Chart.Series
 				If Not serie Is Nothing Then
 					serie.Values.Clear()
-					CType(serie, NXYScatterSeries).XValues.Clear()
+					serie.XValues.Clear()
 				End If
 			Next serie
 
@@ -466,16 +466,11 @@ Partial Public Class OPCTrendControl
 	''' values.
 	''' </summary>
 	Public Sub HistorySelect(ByVal StartDate As Date, ByVal EndDate As Date)
-		Dim tempStartDate As Date
-		Dim tempEndDate As Date
-
-		tempStartDate = StartDate
-		tempEndDate = EndDate
-		If tempStartDate >= tempEndDate Then
+		If StartDate >= EndDate Then
 			Exit Sub
 		End If
-		m_HistoryStartDateTime = tempStartDate
-		m_HistoryEndDateTime = tempEndDate
+		m_HistoryStartDateTime = StartDate
+		m_HistoryEndDateTime = EndDate
 		m_HistoryTimeFrame = m_HistoryEndDateTime.Subtract(m_HistoryStartDateTime).TotalSeconds
 		m_HistorySampleRate = 0
 
@@ -498,7 +493,7 @@ Partial Public Class OPCTrendControl
 		For Each serie In m_Chart.Series
 			If Not serie Is Nothing Then
 				serie.Values.Clear()
-				CType(serie, NXYScatterSeries).XValues.Clear()
+				serie.XValues.Clear()
 			End If
 		Next serie
 
@@ -536,7 +531,7 @@ Partial Public Class OPCTrendControl
 		Else
 			' There are 10^7 ticks per second, so 1.5 seconds is 15,000,000 ticks. CLng rounds, so
 			' parts of a tick are lost.
-			ticksToAdd = CLng(Seconds * (10 ^ 7))
+			ticksToAdd = CLng(Seconds * TimeSpan.TicksPerSecond)
 			' The cursor position is stored as an OLE Automation date, which is days as a Double,
 			' so it is converted to DateTime for exact tick arithmetic.
 			tempDate = DateTime.FromOADate(m_constantLineDataCursor.Value)
@@ -564,7 +559,7 @@ Partial Public Class OPCTrendControl
 		If Not m_dataCursorMode Then
 			Return
 		Else
-			ticksToAdd = CLng(Seconds * (10 ^ 7))
+			ticksToAdd = CLng(Seconds * TimeSpan.TicksPerSecond)
 			tempDate = DateTime.FromOADate(m_constantLineDataCursor.Value)
 			tempDate = tempDate.AddTicks(ticksToAdd)
 			Try
@@ -612,7 +607,7 @@ Partial Public Class OPCTrendControl
 		If Not m_dataCursorMode2 Then
 			Return
 		Else
-			ticksToAdd = CLng(Seconds * (10 ^ 7))
+			ticksToAdd = CLng(Seconds * TimeSpan.TicksPerSecond)
 			tempDate = DateTime.FromOADate(m_constantLineDataCursor2.Value)
 			tempDate = tempDate.AddTicks(-ticksToAdd)
 			Try

@@ -21,7 +21,7 @@ Partial Public Class OPCTrendControl
             ' Shifts data cursor 2 by Seconds; a negative value moves it left. Nothing happens
             ' unless cursor 2 mode is on. A tick is 100 ns, so one second is 10,000,000 ticks,
             ' e.g. 2.5 s gives 25,000,000 ticks.
-            Dim SecondsTicks As Long = CLng(1.0E+7 * Seconds) 'shift amount in ticks.
+            Dim SecondsTicks As Long = CLng(TimeSpan.TicksPerSecond * Seconds) 'shift amount in ticks.
 
             Dim OldValueAsDate As DateTime
             ' The constant line stores its position as an OLE Automation date (a Double counting
@@ -179,14 +179,14 @@ Partial Public Class OPCTrendControl
                             ' logging groups, the pen is silently skipped.
                             If AvailableHistoryTags.GetLength(0) > 1 Then
                                 'user needs to select which history tag.
-                                Dim FormMutliple As New FormMultipleHistoryTags
-                                FormMutliple.LabelTagPath.Text = Pen.TagPath
+                                Dim FormMultiple As New FormMultipleHistoryTags
+                                FormMultiple.LabelTagPath.Text = Pen.TagPath
                                 Dim TempName As String
                                 For Each TempName In AvailableHistoryTags
-                                    FormMutliple.ListBoxHistoryTags.Items.Add(TempName)
+                                    FormMultiple.ListBoxHistoryTags.Items.Add(TempName)
                                 Next
-                                If FormMutliple.ShowDialog() = DialogResult.OK Then
-                                    Dim SelectionCount As Integer = FormMutliple.ListBoxHistoryTags.SelectedItems.Count
+                                If FormMultiple.ShowDialog() = DialogResult.OK Then
+                                    Dim SelectionCount As Integer = FormMultiple.ListBoxHistoryTags.SelectedItems.Count
                                     If SelectionCount <> 1 Then
                                         MessageBox.Show("For real-time Tags with multiple Logging Groups please select which Logging Group to use.", "You must select Logging Group", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                         Exit Sub
@@ -195,14 +195,14 @@ Partial Public Class OPCTrendControl
                                         'User has selected 1 item.
                                         'Add Selected item to used history tags.
                                         If NetworkNode = "localhost" Then
-                                            Pen.HistoryTag = CStr(FormMutliple.ListBoxHistoryTags.SelectedItem)
+                                            Pen.HistoryTag = CStr(FormMultiple.ListBoxHistoryTags.SelectedItem)
                                         Else
                                             ' Remote tags are stored with a "\\node\" prefix, so
                                             ' GetNetworkNodeFromTag maps them back to this node.
                                             ' Local tags stay bare, which maps to "localhost".
                                             ' Because HistoryTag is now set, pass two takes the
                                             ' Else branch for this pen and shows no second dialog.
-                                            Pen.HistoryTag = CStr("\\" + NetworkNode + "\" + FormMutliple.ListBoxHistoryTags.SelectedItem) 'add network node to the tag name.
+                                            Pen.HistoryTag = CStr("\\" + NetworkNode + "\" + FormMultiple.ListBoxHistoryTags.SelectedItem) 'add network node to the tag name.
                                         End If
 
                                         ReDim Preserve TagNames(TagNames.GetLength(0))
@@ -320,20 +320,20 @@ Partial Public Class OPCTrendControl
                                 ' one.
                                 If AvailableHistoryTags.GetLength(0) > 1 Then
                                     'user needs to select which history tag.
-                                    Dim FormMutliple As New FormMultipleHistoryTags
-                                    FormMutliple.LabelTagPath.Text = Pen.TagPath
+                                    Dim FormMultiple As New FormMultipleHistoryTags
+                                    FormMultiple.LabelTagPath.Text = Pen.TagPath
                                     Dim TempName As String
                                     For Each TempName In AvailableHistoryTags
-                                        FormMutliple.ListBoxHistoryTags.Items.Add(TempName)
+                                        FormMultiple.ListBoxHistoryTags.Items.Add(TempName)
                                     Next
-                                    If FormMutliple.ShowDialog() = DialogResult.OK Then
+                                    If FormMultiple.ShowDialog() = DialogResult.OK Then
 
                                         'User has selected 1 item.
                                         'Add Selected item to used history tags.
                                         If NetworkNode = "localhost" Then
-                                            Pen.HistoryTag = CStr(FormMutliple.ListBoxHistoryTags.SelectedItem)
+                                            Pen.HistoryTag = CStr(FormMultiple.ListBoxHistoryTags.SelectedItem)
                                         Else
-                                            Pen.HistoryTag = CStr("\\" + NetworkNode + "\" + FormMutliple.ListBoxHistoryTags.SelectedItem) 'add network node to the tag name.
+                                            Pen.HistoryTag = CStr("\\" + NetworkNode + "\" + FormMultiple.ListBoxHistoryTags.SelectedItem) 'add network node to the tag name.
                                         End If
 
                                         ReDim Preserve TagNames(TagNames.GetLength(0))

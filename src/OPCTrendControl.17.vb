@@ -29,15 +29,15 @@ Partial Public Class OPCTrendControl
             ' The first step back from live skips the window now on screen. With a TimeFrame of
             ' 600 seconds and the time now 12:00:00, the end becomes 11:50:00 and the start
             ' 11:40:00. TimeFrame is in seconds, and one second is 10,000,000 ticks.
-            m_HistoryEndDateTime = lEndDateTime.AddTicks(-m_HistoryTimeFrame * 10000000)
-            m_HistoryStartDateTime = m_HistoryEndDateTime.AddTicks(-m_HistoryTimeFrame * 10000000)
+            m_HistoryEndDateTime = lEndDateTime.AddTicks(-m_HistoryTimeFrame * TimeSpan.TicksPerSecond)
+            m_HistoryStartDateTime = m_HistoryEndDateTime.AddTicks(-m_HistoryTimeFrame * TimeSpan.TicksPerSecond)
         Else
             'If we are already in history then stay 
             'with whatever the current history time frame
             'is
             m_HistoryTimeFrame = (m_HistoryEndDateTime - m_HistoryStartDateTime).TotalSeconds
-            m_HistoryStartDateTime = m_HistoryStartDateTime.AddTicks(-m_HistoryTimeFrame * 10000000)
-            m_HistoryEndDateTime = m_HistoryEndDateTime.AddTicks(-m_HistoryTimeFrame * 10000000)
+            m_HistoryStartDateTime = m_HistoryStartDateTime.AddTicks(-m_HistoryTimeFrame * TimeSpan.TicksPerSecond)
+            m_HistoryEndDateTime = m_HistoryEndDateTime.AddTicks(-m_HistoryTimeFrame * TimeSpan.TicksPerSecond)
         End If
         'If the custom history project is enabled then work out the 
         'new values for the custom history project
@@ -188,8 +188,8 @@ Partial Public Class OPCTrendControl
         Next
         'Clears the data for the valus label columns in the data grid
         SyncLock m_DataValuesForLegendHashtable.SyncRoot
-            For Each peListOfStringsClear As ArrayList In m_DataValuesForLegendHashtable.Values
-                peListOfStringsClear.Clear()
+            For Each valueArray As ArrayList In m_DataValuesForLegendHashtable.Values
+                valueArray.Clear()
             Next
         End SyncLock
 
@@ -216,14 +216,14 @@ Partial Public Class OPCTrendControl
             ' that has not been logged yet. With a TimeFrame of 600 seconds at 12:00:00, the
             ' window runs from 12:00:00 to 12:10:00.
             m_HistoryStartDateTime = lStartDateTime
-            m_HistoryEndDateTime = m_HistoryStartDateTime.AddTicks(m_HistoryTimeFrame * 10000000)
+            m_HistoryEndDateTime = m_HistoryStartDateTime.AddTicks(m_HistoryTimeFrame * TimeSpan.TicksPerSecond)
         Else
             'If we are already in history then stay 
             'with whatever the current history time frame
             'is
             m_HistoryTimeFrame = (m_HistoryEndDateTime - m_HistoryStartDateTime).TotalSeconds
-            m_HistoryStartDateTime = m_HistoryStartDateTime.AddTicks(m_HistoryTimeFrame * 10000000)
-            m_HistoryEndDateTime = m_HistoryEndDateTime.AddTicks(m_HistoryTimeFrame * 10000000)
+            m_HistoryStartDateTime = m_HistoryStartDateTime.AddTicks(m_HistoryTimeFrame * TimeSpan.TicksPerSecond)
+            m_HistoryEndDateTime = m_HistoryEndDateTime.AddTicks(m_HistoryTimeFrame * TimeSpan.TicksPerSecond)
         End If
         'If the custom history project is enabled then work out the 
         'new values for the custom history project
@@ -357,8 +357,8 @@ Partial Public Class OPCTrendControl
         Next
         'Clears the data for the valus label columns in the data grid
         SyncLock m_DataValuesForLegendHashtable.SyncRoot
-            For Each peListOfStringsClear As ArrayList In m_DataValuesForLegendHashtable.Values
-                peListOfStringsClear.Clear()
+            For Each valueArray As ArrayList In m_DataValuesForLegendHashtable.Values
+                valueArray.Clear()
             Next
         End SyncLock
 
@@ -461,9 +461,7 @@ Partial Public Class OPCTrendControl
         ' The dialog opens on the last path used. That path changes only after OK with a file name
         ' that is not empty.
         SaveFileDialogForTrendData.FileName = m_LastUsedTrendDataPath
-        Dim pdgrDialogResult As System.Windows.Forms.DialogResult
-        pdgrDialogResult = SaveFileDialogForTrendData.ShowDialog
-        If pdgrDialogResult = System.Windows.Forms.DialogResult.OK Then
+        If SaveFileDialogForTrendData.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             'Try to save a huge data file
             If SaveFileDialogForTrendData.FileName = "" Then
                 MessageBox.Show("No file name was specified", "Cannot save trend data file", MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -21,8 +21,7 @@ Partial Public Class OPCTrendControl
 
         OpenFileDialogForTrendData.FileName = m_LastUsedTrendDataPath
 
-        Dim DialogResult As DialogResult = OpenFileDialogForTrendData.ShowDialog()
-        If DialogResult = Windows.Forms.DialogResult.OK Then
+        If OpenFileDialogForTrendData.ShowDialog() = Windows.Forms.DialogResult.OK Then
             If OpenFileDialogForTrendData.FileName = "" Then
                 MessageBox.Show("No file name was specified", "Cannot load trend data file", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
@@ -44,8 +43,6 @@ Partial Public Class OPCTrendControl
         Dim f As FileStream
         Dim i As Integer
         Dim p As Integer
-        Dim d As ClassPen
-        Dim ErrorMessage As String = "Success"
 
         Dim nls As NLineSeries
 
@@ -71,16 +68,14 @@ Partial Public Class OPCTrendControl
                 bf.Serialize(f, m_LoadTrendDataPens.GetLength(0))
                 If m_LoadTrendDataPens.GetLength(0) > 0 Then
                     For i = 0 To m_LoadTrendDataPens.GetLength(0) - 1
-                        d = m_LoadTrendDataPens(i)
-                        bf.Serialize(f, d)
+                        bf.Serialize(f, m_LoadTrendDataPens(i))
                     Next
                 End If
             Else
                 bf.Serialize(f, m_ChartParameters.Pens.GetLength(0))
                 If m_ChartParameters.Pens.GetLength(0) > 0 Then
                     For i = 0 To m_ChartParameters.Pens.GetLength(0) - 1
-                        d = m_ChartParameters.Pens(i)
-                        bf.Serialize(f, d)
+                        bf.Serialize(f, m_ChartParameters.Pens(i))
                     Next
                 End If
             End If
@@ -104,7 +99,7 @@ Partial Public Class OPCTrendControl
                 Else    'The chart is setup but data has not been added yet.
                     'Use the current time for LastDataDateTimeSet
                     Dim dt As DateTime = Now
-                    bf.Serialize(f, dt.AddTicks(-m_ChartParameters.ChartRates.TimeFrame * 10000000))
+                    bf.Serialize(f, dt.AddTicks(-m_ChartParameters.ChartRates.TimeFrame * TimeSpan.TicksPerSecond))
                     bf.Serialize(f, dt)
                 End If
                 bf.Serialize(f, m_ChartParameters.ChartRates.TimeFrame)
@@ -114,15 +109,15 @@ Partial Public Class OPCTrendControl
             'Build list of pen indexes arrays
             colPenIndexes = New ArrayList()
             PenIndexes = New Integer() {}
-            Dim v As Integer
+            Dim nodeInfoCount As Integer
             If m_InHistoryMode Then
-                v = colHistoryNetworkNodeInfo.Count
+                nodeInfoCount = colHistoryNetworkNodeInfo.Count
             ElseIf m_InLoadTrendDataMode Then
-                v = m_LoadTrendDataPenIndexesArray.GetLength(0)
+                nodeInfoCount = m_LoadTrendDataPenIndexesArray.GetLength(0)
             Else
-                v = colNetworkNodeInfo.Count
+                nodeInfoCount = colNetworkNodeInfo.Count
             End If
-            For i = 0 To v - 1
+            For i = 0 To nodeInfoCount - 1
 
                 bPenIndexSet = False
                 If m_InHistoryMode Then
@@ -172,12 +167,12 @@ Partial Public Class OPCTrendControl
                 bf.Serialize(f, colPenIndexes.Item(i))
             Next
             nls = DirectCast(m_Chart.Series(0), NLineSeries)
-            Dim XValuesCount As Integer = DirectCast(nls, NXYScatterSeries).XValues.Count
+            Dim XValuesCount As Integer = nls.XValues.Count
             X = New Double(XValuesCount - 1) {}
 
             If XValuesCount > 0 Then
                 For p = 0 To XValuesCount - 1
-                    X(p) = CDbl(DirectCast(nls, NXYScatterSeries).XValues(p))
+                    X(p) = CDbl(nls.XValues(p))
                 Next
             End If
             bf.Serialize(f, X)
@@ -217,9 +212,7 @@ Partial Public Class OPCTrendControl
             Catch
             End Try
 
-            ErrorMessage = "Error in saving file.  Exception: " + ex.Message
-
-            Return ErrorMessage
+            Return "Error in saving file.  Exception: " + ex.Message
 
         End Try
 
@@ -230,7 +223,6 @@ Partial Public Class OPCTrendControl
     Public Function LoadData(ByVal FilePath As String) As String
         Dim f As FileStream
         Dim i As Integer
-        Dim ErrorMessage As String
         Dim nls As NLineSeries
         Dim vArray As ArrayList
         Dim X As Double()
@@ -307,7 +299,7 @@ Partial Public Class OPCTrendControl
                 For Each nls In m_Chart.Series
                     If Not nls Is Nothing Then
                         nls.Values.Clear()
-                        DirectCast(nls, NXYScatterSeries).XValues.Clear()
+                        nls.XValues.Clear()
                     End If
                 Next
 
@@ -334,25 +326,20 @@ Partial Public Class OPCTrendControl
                 Dim vDataArray As ArrayList
 
                 Dim pen As ClassPen
-                Dim iHashtable_PenIndexCount As Integer
+                Dim iValueCount As Integer
 
-                Dim bIsValueDecimal As Boolean
-
-                Dim bSetLegend As Boolean
-                Dim bLegendCountSet As Boolean
-                Dim bValueToInsertIsNull As Boolean
+                Dim bFillLegend As Boolean
                 Dim dtEndDateTime As DateTime
                 Dim dtStartDateTime As DateTime
                 Dim bPageSet As Boolean
-                Dim dPagingFactorForMaximumDate As Double
-                Dim dPagingFactorForMinimumDate As Double
+                Dim dPagingFactorForStartDate As Double
+                Dim dPagingFactorForEndDate As Double
                 Dim j As Integer
 
-                bSetLegend = False
-                bLegendCountSet = False
+                bFillLegend = False
 
-                dPagingFactorForMaximumDate = 0.0#
-                dPagingFactorForMinimumDate = 1.0#
+                dPagingFactorForStartDate = 0.0#
+                dPagingFactorForEndDate = 1.0#
 
                 'Deterine what the values should be based on the timeframe
                 'I represent what things will look like when in a paging view
@@ -363,12 +350,9 @@ Partial Public Class OPCTrendControl
                         If Not m_dataCursorMode And Not m_dataCursorMode2 Then
 
                             If m_constantLineDataCursor Is Nothing And m_constantLineDataCursor2 Is Nothing Then
-                                bLegendCountSet = True
+                                bFillLegend = True
                             End If
                         End If
-
-                        bValueToInsertIsNull = False
-                        bIsValueDecimal = False
 
                         If Not m_Chart.Axis(StandardAxis.PrimaryX).PagingView Is Nothing Then
                             If m_Chart.Axis(StandardAxis.PrimaryX).PagingView.Enabled Then
@@ -377,27 +361,27 @@ Partial Public Class OPCTrendControl
                         End If
 
                         If bPageSet Then
-                            dPagingFactorForMaximumDate = (CDbl(m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin) - CDbl(m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)) / (CDbl(m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End) - CDbl(m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin))
-                            dPagingFactorForMinimumDate = 1.0# - (CDbl(m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End) - CDbl(m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End)) / (CDbl(m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End) - CDbl(m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin))
+                            dPagingFactorForStartDate = (m_Chart.Axis(StandardAxis.PrimaryX).PageRange.Begin - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
+                            dPagingFactorForEndDate = 1.0# - (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).PageRange.End) / (m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.End - m_Chart.Axis(StandardAxis.PrimaryX).ViewRange.Begin)
                         End If
 
                         If bPageSet Then
-                            dtStartDateTime = m_LastXDateTimeMin.AddTicks(m_LoadTrendDataTimeFrame * 10000000 * dPagingFactorForMaximumDate)
-                            dtEndDateTime = m_LastXDateTimeMin.AddTicks(m_LoadTrendDataTimeFrame * 10000000 * dPagingFactorForMinimumDate)
+                            dtStartDateTime = m_LastXDateTimeMin.AddTicks(m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond * dPagingFactorForStartDate)
+                            dtEndDateTime = m_LastXDateTimeMin.AddTicks(m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond * dPagingFactorForEndDate)
                         Else
                             dtStartDateTime = m_LastXDateTimeMin
-                            dtEndDateTime = m_LastXDateTimeMin.AddTicks(m_LoadTrendDataTimeFrame * 10000000)
+                            dtEndDateTime = m_LastXDateTimeMin.AddTicks(m_LoadTrendDataTimeFrame * TimeSpan.TicksPerSecond)
                         End If
 
                         m_LastXDateTimeMax = dtEndDateTime
 
-                        If bLegendCountSet Then
+                        If bFillLegend Then
                             'Set the first legend to the time since were not connected to any network node yet
                             legendCellData = DirectCast(m_Legend.Data.Items(0), NLegendItemCellData)
                             If Not legendCellData Is Nothing Then
                                 legendLabel = dtEndDateTime.ToString(m_ChartParameters.XAxis.DateTimeFormat)
 
-                                DirectCast(legendCellData, NLegendTextCellData).Text = legendLabel
+                                legendCellData.Text = legendLabel
                             End If
                             Dim iLegendItemIndex As Integer
                             If Not m_Legend Is Nothing Then
@@ -407,7 +391,7 @@ Partial Public Class OPCTrendControl
                                         If Not legendCellData Is Nothing Then
                                             legendLabel = "?"
 
-                                            DirectCast(legendCellData, NLegendTextCellData).Text = legendLabel
+                                            legendCellData.Text = legendLabel
                                         End If
                                     End If
                                     iLegendItemIndex = iLegendItemIndex + 1
@@ -437,10 +421,10 @@ Partial Public Class OPCTrendControl
                                         nls = DirectCast(m_Chart.Series(iHashtable_PenIndex), NLineSeries)
                                         vDataArray = DirectCast(m_DataValuesForLegendHashtable.Item(iHashtable_PenIndex), ArrayList)
 
-                                        iHashtable_PenIndexCount = vDataArray.Count
+                                        iValueCount = vDataArray.Count
 
                                         If Not nls Is Nothing Then
-                                            For j = 0 To iHashtable_PenIndexCount - 1
+                                            For j = 0 To iValueCount - 1
 
 
                                                 'Determine if the value is NULL or not in which the chart series cannot change its value
@@ -486,11 +470,11 @@ Partial Public Class OPCTrendControl
                                                 End If
 
                                                 If X.GetLength(0) > j Then
-                                                    DirectCast(nls, NXYScatterSeries).XValues.Add(X(j))
+                                                    nls.XValues.Add(X(j))
                                                 End If
 
                                                 'Setup the legend
-                                                If bLegendCountSet Then
+                                                If bFillLegend Then
                                                     If Not m_Legend Is Nothing Then
                                                         legendCellData = DirectCast(m_Legend.Data.Items(iPenIndex), NLegendItemCellData)
 
@@ -533,7 +517,7 @@ Partial Public Class OPCTrendControl
                                                                     legendLabel = legendLabel & pen.Units
                                                                 End If
 
-                                                                DirectCast(legendCellData, NLegendTextCellData).Text = legendLabel
+                                                                legendCellData.Text = legendLabel
                                                             End If
                                                         End If
                                                     End If
@@ -565,8 +549,7 @@ Partial Public Class OPCTrendControl
 
             End Try
 
-            ErrorMessage = "Error in loading file.  Exception: " + ex.Message
-            Return ErrorMessage
+            Return "Error in loading file.  Exception: " + ex.Message
 
         End Try
 
