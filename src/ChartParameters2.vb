@@ -199,22 +199,22 @@ Friend Class ClassChartParameters
 
         ' The version gates which entries exist. When it is below 1, only the pen array and
         ' CustomHistorySelect are set, and every other member stays Nothing.
-        Dim ParamVersioNumber As Integer = info.GetInt32("ParametersVersionNumber")
-        If ParamVersioNumber >= 1 Then
+        Dim ParamVersionNumber As Integer = info.GetInt32("ParametersVersionNumber")
+        If ParamVersionNumber >= 1 Then
             m_ChartRates = CType(info.GetValue("ChartRates", GetType(ClassChartRates)), ClassChartRates)
 
             ReDim m_PensArray(-1)
             Dim PenCount As Integer = info.GetInt32("PenCount")
-            Dim Temp As Integer
-            Dim NewDoubleSet As ClassPen
+            Dim PenIndex As Integer
+            Dim NewPen As ClassPen
             ' Each pen reads its own entries keyed by its index. The array grows by one element
-            ' per pass, so index Temp is always the last slot. A PenCount of 0 leaves the array
+            ' per pass, so index PenIndex is always the last slot. A PenCount of 0 leaves the array
             ' empty.
-            For Temp = 0 To PenCount - 1 'Read the pens out of the file and add them to the ParameterPen array 
-                NewDoubleSet = New ClassPen(info, context, Temp)
+            For PenIndex = 0 To PenCount - 1 'Read the pens out of the file and add them to the ParameterPen array 
+                NewPen = New ClassPen(info, context, PenIndex)
                 ReDim Preserve m_PensArray(m_PensArray.GetLength(0)) 'add one element to the Pen array
-                m_PensArray(Temp) = NewDoubleSet
-            Next Temp
+                m_PensArray(PenIndex) = NewPen
+            Next PenIndex
             m_Margins = CType(info.GetValue("ChartMargins", GetType(ClassChartMargins)), ClassChartMargins)
 
             m_YAxis = CType(info.GetValue("YAxis", GetType(ClassYAxis)), ClassYAxis)
@@ -240,7 +240,7 @@ Friend Class ClassChartParameters
         End If
 
         ' Version 1 files have no CustomHistorySelect entry, so a default one is created instead.
-        If ParamVersioNumber >= 2 Then 'the customhistoryselect has been added in version 2
+        If ParamVersionNumber >= 2 Then 'the customhistoryselect has been added in version 2
             m_CustomHistorySelect = CType(info.GetValue("CustomHistorySelect", GetType(ClassCustomHistorySelect)), ClassCustomHistorySelect)
         Else 'For older versions setup default custom fields.
             m_CustomHistorySelect = New ClassCustomHistorySelect
@@ -249,8 +249,8 @@ Friend Class ClassChartParameters
     End Sub
 
     Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
-        Dim MultiModeTypes As Integer
-        Dim Temp As Integer
+        Dim MultiLineModeValue As Integer
+        Dim PenIndex As Integer
         ' Raise this and add a matching version branch in the deserializing constructor whenever
         ' an entry is added. Key names here must match the ones read there.
         Dim ParamVersionNumber As Integer = 2
@@ -260,11 +260,9 @@ Friend Class ClassChartParameters
         ' PenCount must be written so the constructor knows how many indexed pens to read back.
         ' Every element must be non-Nothing, because each one is asked to write its own data.
         info.AddValue("PenCount", m_PensArray.GetLength(0))
-        Dim TempPen As ClassPen
-        For Temp = 0 To m_PensArray.GetLength(0) - 1 'go through all of the pens in the array
-            TempPen = m_PensArray(Temp) 'and store them in the file
-            TempPen.GetObjectData(info, context, Temp)
-        Next Temp
+        For PenIndex = 0 To m_PensArray.GetLength(0) - 1 'go through all of the pens in the array
+            m_PensArray(PenIndex).GetObjectData(info, context, PenIndex) 'and store them in the file
+        Next PenIndex
         info.AddValue("Pens", m_PensArray)
         info.AddValue("ChartMargins", m_Margins)
 
@@ -274,8 +272,8 @@ Friend Class ClassChartParameters
         info.AddValue("ChartLegend", m_Legend)
 
         ' The enum is stored as its Integer value.
-        MultiModeTypes = m_MultiLineMode
-        info.AddValue("MultiLineMode", MultiModeTypes)
+        MultiLineModeValue = m_MultiLineMode
+        info.AddValue("MultiLineMode", MultiLineModeValue)
 
         info.AddValue("ChartWalls", m_Walls)
 
@@ -309,7 +307,7 @@ Friend Class ClassChartParameters
         RaiseEvent PropertyChanged(propertyName)
     End Sub
 
-    Private Sub m_XAxis_PropertyChagned(ByVal propertyName As String) Handles m_XAxis.PropertyChanged
+    Private Sub m_XAxis_PropertyChanged(ByVal propertyName As String) Handles m_XAxis.PropertyChanged
         RaiseEvent PropertyChanged(propertyName)
     End Sub
 
@@ -389,8 +387,7 @@ Friend Class PenEditor
             ' The returned array always has one more element than the form's Pens, and the last
             ' element is a new ClassPen built here.
             ReDim Preserve RetArray(RetArray.GetLength(0))
-            Dim NewPen As New ClassPen("FromPenEditor", "")
-            RetArray(RetArray.GetLength(0) - 1) = NewPen
+            RetArray(RetArray.GetLength(0) - 1) = New ClassPen("FromPenEditor", "")
             Return RetArray ' update object value
         Else
             Return value
@@ -445,11 +442,9 @@ Friend Class CustomFieldEditor
         ' The value must be a ClassCustomHistoryField array or Nothing for this cast to succeed.
         form.Fields = CType(value, ClassCustomHistoryField())
         form.RefreshFieldList()
-        Dim RetArray() As ClassCustomHistoryField
         If editorService.ShowDialog(form) = System.Windows.Forms.DialogResult.OK Then
             ' The form's array is returned as it is, with no element added.
-            RetArray = form.Fields
-            Return RetArray ' update object value
+            Return form.Fields ' update object value
         Else
             Return value
         End If
@@ -524,11 +519,11 @@ Public Class ClassChartRates
                 End If
 
                 'update UpdateRate as trend becomes more full, incrementally reduce update rate
-                Dim NumbersofSamples As Integer = CInt(TimeFrame / SampleRate)
+                Dim NumberOfSamples As Integer = CInt(TimeFrame / SampleRate)
                 ' The update rate is one second per 100 samples, rounded with CInt's banker's
                 ' rounding. For example, 600 s / 1 s gives 600 samples and an UpdateRate of 6,
                 ' while 250 samples gives 2.5, which rounds to 2.
-                Dim TempUpdateRate As Integer = CInt(NumbersofSamples / 100.0)
+                Dim TempUpdateRate As Integer = CInt(NumberOfSamples / 100.0)
 
                 ' TempUpdateRate is an Integer, so this test only catches 0 or less. A 0 is then
                 ' raised to the 0.01 floor by the UpdateRate setter. For example, 10 s / 1 s gives
@@ -572,8 +567,8 @@ Public Class ClassChartRates
                 End If
 
                 'update UpdateRate as trend becomes more full, incrementally reduce update rate
-                Dim NumbersofSamples As Integer = CInt(TimeFrame / SampleRate)
-                Dim TempUpdateRate As Integer = CInt(NumbersofSamples / 100.0)
+                Dim NumberOfSamples As Integer = CInt(TimeFrame / SampleRate)
+                Dim TempUpdateRate As Integer = CInt(NumberOfSamples / 100.0)
 
                 If TempUpdateRate < 0.01 Then
                     TempUpdateRate = 0

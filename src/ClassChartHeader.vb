@@ -62,9 +62,9 @@ Public Class ClassChartHeader
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
 
         '' see if we are the correct version
-        Dim x As Integer
-        x = info.GetInt32("HeaderVersionNumber")
-        If x >= 1 Then
+        Dim VersionNumber As Integer
+        VersionNumber = info.GetInt32("HeaderVersionNumber")
+        If VersionNumber >= 1 Then
 
             ''get items from dictionary
             m_Text = info.GetString("HeaderText")
@@ -85,7 +85,7 @@ Public Class ClassChartHeader
         ' version 1
         i = 1
         ' Still version 1. When a key is added, raise this number and read the key in the
-        ' constructor under If x >= 2.
+        ' constructor under If VersionNumber >= 2.
         info.AddValue("HeaderVersionNumber", i)
         info.AddValue("HeaderText", m_Text)
         info.AddValue("HeaderFont", m_Font)

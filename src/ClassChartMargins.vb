@@ -117,10 +117,10 @@ Public Class ClassChartMargins
     ''' A version below 1 leaves every default in place.
     ''' </summary>
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
-        Dim idx As Integer
+        Dim versionNum As Integer
 
-        idx = info.GetInt32("ChartMarginsVersionNumber")
-        If idx >= 1 Then
+        versionNum = info.GetInt32("ChartMarginsVersionNumber")
+        If versionNum >= 1 Then
             m_Left = info.GetInt32("MarginLeft")
             m_Right = info.GetInt32("MarginRight")
             m_Top = info.GetInt32("MarginTop")

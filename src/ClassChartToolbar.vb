@@ -892,34 +892,34 @@ Public Class ClassChartToolbar
         ' SerializationException for a missing name. A stored version of 0 loads nothing and keeps
         ' all defaults. Reads are by name, so their order need not match the write order in
         ' GetObjectData.
-        Dim iPos As Int32
-        Dim lVersionNumber As Int32
+        Dim IntValue As Int32
+        Dim VersionNumber As Int32
 
         ' A value above 9 still reads every known key and ignores any others. A future version
         ' must keep writing all of these keys for that to work.
-        lVersionNumber = info.GetInt32("ChartToolbarVersionNumber")
-        If lVersionNumber >= 1 Then
+        VersionNumber = info.GetInt32("ChartToolbarVersionNumber")
+        If VersionNumber >= 1 Then
             ' Enums are stored as their Int32 value. Renumbering ToolbarPositionTypes or
             ' ToolbarSizeTypes members would change what older saved settings load as.
-            iPos = info.GetInt32("ToolbarPosition")
-            m_Position = CType(iPos, ToolbarPositionTypes)
+            IntValue = info.GetInt32("ToolbarPosition")
+            m_Position = CType(IntValue, ToolbarPositionTypes)
             m_Visible = info.GetBoolean("ToolbarVisible")
         End If
-        If lVersionNumber >= 2 Then
+        If VersionNumber >= 2 Then
             m_EnableRuntimeMenu = info.GetBoolean("EnableRuntimeMenu")
         End If
         ' Saved since version 3. Earlier data is set to Medium here, which matches the field
         ' default.
-        If lVersionNumber >= 3 Then
-            iPos = info.GetInt32("ToolbarSize")
-            m_Size = CType(iPos, ToolbarSizeTypes)
+        If VersionNumber >= 3 Then
+            IntValue = info.GetInt32("ToolbarSize")
+            m_Size = CType(IntValue, ToolbarSizeTypes)
         Else
             m_Size = ToolbarSizeTypes.Medium
         End If
         ' Many keys from here through version 5 end in a space. The text, including that space,
         ' must match the key written in GetObjectData exactly, or GetBoolean throws.
         ' "EditButtonVisible" is the one in this group without a trailing space.
-        If lVersionNumber >= 4 Then
+        If VersionNumber >= 4 Then
             m_EditButtonVisible = info.GetBoolean("EditButtonVisible")
             ' The key ends in a space, matching the write of DataGridButtonVisible.
             m_DataGridButtonVisible = info.GetBoolean("DataGridButtonVisible ")
@@ -940,7 +940,7 @@ Public Class ClassChartToolbar
             m_CloseButtonVisible = info.GetBoolean("CloseButtonVisible ")
         End If
         ' Every key in this branch ends in a space, as written.
-        If lVersionNumber >= 5 Then
+        If VersionNumber >= 5 Then
             ' Version 5 data includes Save Data and Load Data flags only from version 6, and Data
             ' Cursor 2 only from version 7, so those stay True here for version 5 data.
             m_EnableRuntimeMenuHistory = info.GetBoolean("EnableRuntimeMenuHistory ")
@@ -983,7 +983,7 @@ Public Class ClassChartToolbar
 
         End If
         ' Version 6 keys have no trailing space. Writer and reader must agree on that as well.
-        If lVersionNumber >= 6 Then
+        If VersionNumber >= 6 Then
             m_EnableRuntimeMenuSaveData = info.GetBoolean("EnableRuntimeMenuSaveData")
             m_EnableRuntimeMenuLoadData = info.GetBoolean("EnableRuntimeMenuLoadData")
             m_SaveDataButtonVisible = info.GetBoolean("SaveDataButtonVisible")
@@ -991,14 +991,14 @@ Public Class ClassChartToolbar
         End If
         ' Data Cursor 2 arrived later than the first data cursor flags. Older data leaves both the
         ' button and the menu entry at True.
-        If lVersionNumber >= 7 Then
+        If VersionNumber >= 7 Then
             m_DataCursor2ButtonVisible = info.GetBoolean("DataCursor2ButtonVisible")
             m_EnableRuntimeMenuDataCursor2 = info.GetBoolean("EnableRuntimeMenuDataCursor2")
         End If
         ' Before version 8 there was no separate history toolbar setting. The history toolbar then
         ' follows the main toolbar's visibility, so data saved with the toolbar hidden also hides
         ' the history toolbar. HistoryToolbarVisibleAtRuntime stays False in that case.
-        If lVersionNumber >= 8 Then
+        If VersionNumber >= 8 Then
             m_HistoryToolbarVisible = info.GetBoolean("HistoryToolbarVisible")
             m_HistoryToolbarVisibleAtRuntime = info.GetBoolean("HistoryToolbarVisibleAtRuntime")
         Else
@@ -1007,9 +1007,9 @@ Public Class ClassChartToolbar
             m_HistoryToolbarVisible = m_Visible
         End If
         ' Stored like ToolbarPosition, as the Int32 value of the enum.
-        If lVersionNumber >= 9 Then
-            iPos = info.GetInt32("DataViewToolbarPosition")
-            m_DataViewPosition = CType(iPos, ToolbarPositionTypes)
+        If VersionNumber >= 9 Then
+            IntValue = info.GetInt32("DataViewToolbarPosition")
+            m_DataViewPosition = CType(IntValue, ToolbarPositionTypes)
         Else
             ' This repeats the field default, so data from before version 9 places the data view
             ' toolbar at the top.
@@ -1025,25 +1025,25 @@ Public Class ClassChartToolbar
         ' Always writes the full current set of keys under version 9. Every key written here must
         ' be read, with the same text, in the deserializing constructor's branch for the version
         ' that added it.
-        Dim iPos As Int32
-        Dim lVersionNumber As Int32
+        Dim IntValue As Int32
+        Dim VersionNumber As Int32
 
-        ' When adding a setting, raise this number. Then add a matching "If lVersionNumber >="
+        ' When adding a setting, raise this number. Then add a matching "If VersionNumber >="
         ' branch in the deserializing constructor, with a fallback for older data. Without the new
         ' number, the reader cannot tell old data from new.
-        lVersionNumber = 9
+        VersionNumber = 9
 
         ' The reader looks for this key first. Renaming it makes every saved setting fail to load.
-        info.AddValue("ChartToolbarVersionNumber", lVersionNumber)
+        info.AddValue("ChartToolbarVersionNumber", VersionNumber)
 
         ' The enum is written as a plain Int32, which the reader casts back.
-        iPos = CType(m_Position, Int32)
-        info.AddValue("ToolbarPosition", iPos)
+        IntValue = CType(m_Position, Int32)
+        info.AddValue("ToolbarPosition", IntValue)
         info.AddValue("ToolbarVisible", m_Visible)
 
         info.AddValue("EnableRuntimeMenu", m_EnableRuntimeMenu)
-        iPos = CType(m_Size, Int32)
-        info.AddValue("ToolbarSize", iPos)
+        IntValue = CType(m_Size, Int32)
+        info.AddValue("ToolbarSize", IntValue)
         ' No trailing space here. Many keys below do have one, and each must stay exactly as the
         ' reader spells it.
         info.AddValue("EditButtonVisible", m_EditButtonVisible)

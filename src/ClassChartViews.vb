@@ -89,10 +89,10 @@ Public Class ClassChartViews
             m_ViewAxisDepthNumbers = info.GetBoolean("ViewAxisDepthNumbers")
             ' Enums are stored as Integer and map back by member value, so reordering
             ' PerspectiveViewTypes or LightingTypes changes what saved charts load as.
-            iTemp = CType(info.GetInt32("PerspectiveView"), Integer)
+            iTemp = info.GetInt32("PerspectiveView")
             m_PerspectiveView = CType(iTemp, PerspectiveViewTypes)
             m_PerspectiveDepth = info.GetDouble("PerspectiveDepth")
-            iTemp = CType(info.GetInt32("Lighting"), Integer)
+            iTemp = info.GetInt32("Lighting")
             m_Lighting = CType(iTemp, LightingTypes)
         End If
     End Sub

@@ -101,17 +101,15 @@ Public Class ClassCustomHistoryField
     ''' </summary>
     Public Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext, ByVal intIndex As Integer)
 
-        Dim strVersionLabel As String
         Dim intVersion As Integer
 
         Dim intData As Integer
 
         ' Every key is suffixed with intIndex so that several fields can share one
         ' SerializationInfo. The index must match the one used in GetObjectData.
-        strVersionLabel = "CustomHistoryFieldVersion" & CStr(intIndex)
         ' GetInt32 throws SerializationException when the key is absent, so a field that was
         ' never saved cannot be loaded.
-        intVersion = info.GetInt32(strVersionLabel)
+        intVersion = info.GetInt32("CustomHistoryFieldVersion" & CStr(intIndex))
 
         'Try to read original version
         If intVersion >= 1 Then

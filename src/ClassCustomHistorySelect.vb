@@ -119,13 +119,12 @@ Public Class ClassCustomHistorySelect
 
         '************** ADD NEW ITEMS BELOW ***********************
         info.AddValue("CustomHistoryEnable", m_CustomHistoryEnable)                     'Added Version 1
-        info.AddValue("CustomHistoryIncludeDateTime", CType(m_CustomHistoryIncludeDateTime, [Boolean]))
+        info.AddValue("CustomHistoryIncludeDateTime", m_CustomHistoryIncludeDateTime)
         ' The constructor loops from 0 to this count - 1, so the count and the fields written
         ' below must agree.
-        info.AddValue("CustomHistoryFieldCount", CType(m_CustomHistoryFieldsArray.GetLength(0), Integer))
+        info.AddValue("CustomHistoryFieldCount", m_CustomHistoryFieldsArray.GetLength(0))
         For ThisIndex As Integer = 0 To m_CustomHistoryFieldsArray.GetLength(0) - 1
-            Dim DefinedField As ClassCustomHistoryField = m_CustomHistoryFieldsArray(ThisIndex)
-            DefinedField.GetObjectData(info, context, ThisIndex)
+            m_CustomHistoryFieldsArray(ThisIndex).GetObjectData(info, context, ThisIndex)
         Next ThisIndex
         '************ BUMP VERSION IF ADD NON-OPTIONAL ENTRIES ABOVE *****************
         info.AddValue("ReturnAllData", m_ReturnAllData)                                 'Added Version 2

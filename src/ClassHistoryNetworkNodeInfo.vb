@@ -55,7 +55,7 @@ Friend Class ClassHistoryNetworkNodeInfo
 
     Friend Sub AllDataUpdate(ByVal trendData As Object(), ByRef Pens As ClassPen())
         Dim iterateIndex As Integer
-        Dim data As Integer
+        Dim tagNameStart As Integer
         Dim packetTagCount As Integer
         Dim penIndex As Integer
         Dim localPen As ClassPen
@@ -69,7 +69,7 @@ Friend Class ClassHistoryNetworkNodeInfo
             Case 3
                 ' In a type 3 packet the tag names begin at element 12. Element 4 holds their
                 ' count.
-                data = 12
+                tagNameStart = 12
 
                 m_LastMatchingIndex = CInt(trendData(1))
 
@@ -85,7 +85,7 @@ Friend Class ClassHistoryNetworkNodeInfo
                 End If
                 For iterateIndex = 0 To packetTagCount - 1
                     exists = False
-                    TagName = CStr(trendData(data + iterateIndex))
+                    TagName = CStr(trendData(tagNameStart + iterateIndex))
                     ' m_TagPaths holds every tag seen in earlier packets. A repeated tag is
                     ' not appended again.
                     For pathIndex = 0 To m_TagPaths.GetLength(0) - 1

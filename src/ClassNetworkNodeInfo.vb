@@ -100,8 +100,8 @@ Friend Class ClassNetworkNodeInfo
 
     Friend Sub AllDataUpdate(ByVal trendData As Object(), ByRef Pens As ClassPen())
         Dim datIndex As Integer
-        Dim objData As Integer
-        Dim intPenCount As Integer
+        Dim tagNameStart As Integer
+        Dim intTagCount As Integer
         Dim intPenIndex As Integer
         Dim objPen As ClassPen
         Dim intPen As Integer
@@ -114,17 +114,17 @@ Friend Class ClassNetworkNodeInfo
             ' For every packet type except 3, tag names begin at element 11.
             Select Case CInt(trendData(2))
                 Case Is <> 3
-                    objData = 11
+                    tagNameStart = 11
             End Select
 
             ' Element 1 and the count in element 4 are read for every packet type.
             m_LastMatchingIndex = CInt(trendData(1))
 
-            intPenCount = CInt(trendData(4))
+            intTagCount = CInt(trendData(4))
             m_LastUpdateDateTime = Now()
 
             ' A count of zero gives an empty map.
-            ReDim m_PenIndexes(intPenCount - 1)
+            ReDim m_PenIndexes(intTagCount - 1)
             For datIndex = 0 To m_PenIndexes.GetLength(0) - 1
                 intPen = 0
                 intPenIndex = 0
@@ -143,7 +143,7 @@ Friend Class ClassNetworkNodeInfo
                             ' shorter path throws and is caught below.
                             strTag = strTag.Remove(0, m_NetworkNode.Length + 3)
                         End If
-                        If strTag = trendData(objData + datIndex) Then
+                        If strTag = trendData(tagNameStart + datIndex) Then
                             intPenIndex = intPen
                             Exit For
                         End If

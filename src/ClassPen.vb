@@ -560,10 +560,8 @@ Class HistoryTagEditor
         If editorService Is Nothing Then Return value
         Dim EditingControl As New FormBrowseHistoryTag
         EditingControl.TextBoxHistoryTag.Text = CType(value, String)
-        Dim Result As DialogResult
-        Result = editorService.ShowDialog(EditingControl)
         ' Only OK commits the typed text. Any other dialog result returns the original value.
-        If Result = DialogResult.OK Then
+        If editorService.ShowDialog(EditingControl) = DialogResult.OK Then
             EditValue = EditingControl.TextBoxHistoryTag.Text
         Else
             EditValue = value

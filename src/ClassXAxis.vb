@@ -217,12 +217,12 @@ Public Class ClassXAxis
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
 
         '' see if we are the correct version
-        Dim s As Integer
-        Dim x As Integer
+        Dim StyleValue As Integer
+        Dim VersionNumber As Integer
         ' GetInt32 throws SerializationException if the key is absent, so data without a
         ' version number cannot be loaded.
-        x = info.GetInt32("XAxisVersionNumber")
-        If x >= 1 Then
+        VersionNumber = info.GetInt32("XAxisVersionNumber")
+        If VersionNumber >= 1 Then
 
             ''get items from dictionary
             m_Visible = info.GetBoolean("XAxisVisible")
@@ -234,14 +234,14 @@ Public Class ClassXAxis
             m_LabelMajorTicks = info.GetInt32("XAxisLabelMajorTicks")
             ' Styles are saved as Int32, so they are read as Int32 and then assigned to the
             ' enum. The number is not checked against the defined LineStyleTypes members.
-            s = info.GetInt32("XAxisGridMajorStyle")
-            m_GridMajorStyle = s
+            StyleValue = info.GetInt32("XAxisGridMajorStyle")
+            m_GridMajorStyle = StyleValue
             m_GridMajorStyleFactor = info.GetInt32("XAxisGridMajorStyleFactor")
             m_GridMajorColor = info.GetValue("XAxisGridMajorColor", GetType(Color))
             m_GridMajorWidth = info.GetInt32("XAxisGridMajorWidth")
             m_GridMajorVisible = info.GetBoolean("XAxisGridMajorVisible")
-            s = info.GetInt32("XAxisGridMinorStyle")
-            m_GridMinorStyle = s
+            StyleValue = info.GetInt32("XAxisGridMinorStyle")
+            m_GridMinorStyle = StyleValue
             m_GridMinorStyleFactor = info.GetInt32("XAxisGridMinorStyleFactor")
             m_GridMinorColor = info.GetValue("XAxisGridMinorColor", GetType(Color))
             m_GridMinorWidth = info.GetInt32("XAxisGridMinorWidth")
@@ -249,7 +249,7 @@ Public Class ClassXAxis
         End If
 
         ' changes made after version 1
-        If x >= 2 Then
+        If VersionNumber >= 2 Then
             ' Version 1 data has no such key, so the default format "MM/dd/yyyy HH:mm:ss"
             ' stays in place.
             m_DateTimeHistorySelectionFormat = info.GetString("XAxisDateTimeHistorySelectionFormat")
@@ -261,9 +261,9 @@ Public Class ClassXAxis
         ' like microsoft does, keep a version number, and newest version number 
         ' is handled first, so when old versions are read in from disk
         ' newer properties are given default values
-        Dim fInt As Integer
+        Dim StyleValue As Integer
         ' Raise this whenever a key is added, and read the new key in the constructor under a
-        ' matching If x >= n block. Keys already written must keep their names and types, or
+        ' matching If VersionNumber >= n block. Keys already written must keep their names and types, or
         ' older saved data stops loading.
         Dim CurrentVersion As Integer = 2
 
@@ -277,14 +277,14 @@ Public Class ClassXAxis
         info.AddValue("XAxisLabelMajorTicks", m_LabelMajorTicks)
         ' The enum is converted to a plain Integer so the stored value matches the GetInt32
         ' read in the constructor.
-        fInt = m_GridMajorStyle
-        info.AddValue("XAxisGridMajorStyle", fInt)
+        StyleValue = m_GridMajorStyle
+        info.AddValue("XAxisGridMajorStyle", StyleValue)
         info.AddValue("XAxisGridMajorStyleFactor", m_GridMajorStyleFactor)
         info.AddValue("XAxisGridMajorColor", m_GridMajorColor)
         info.AddValue("XAxisGridMajorWidth", m_GridMajorWidth)
         info.AddValue("XAxisGridMajorVisible", m_GridMajorVisible)
-        fInt = m_GridMinorStyle
-        info.AddValue("XAxisGridMinorStyle", fInt)
+        StyleValue = m_GridMinorStyle
+        info.AddValue("XAxisGridMinorStyle", StyleValue)
         info.AddValue("XAxisGridMinorStyleFactor", m_GridMinorStyleFactor)
         info.AddValue("XAxisGridMinorColor", m_GridMinorColor)
         info.AddValue("XAxisGridMinorWidth", m_GridMinorWidth)

@@ -388,16 +388,16 @@ Public Class ClassYAxis
     ''' SerializationInfo throws when a named value is missing.
     ''' </summary>
     Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
-        Dim idx As Integer
+        Dim IntValue As Integer
         ' The version is read first because it decides which keys the stream holds.
         Dim versionNum As Integer = info.GetInt32("YAxisVersionNumber")
 
         If versionNum >= 1 Then
             'version 1 or higher
-            idx = info.GetInt32("YAxisScaleMode")
+            IntValue = info.GetInt32("YAxisScaleMode")
             ' Enums travel as Integer. CType does not check the value, so an integer with no
             ' matching member is kept as is.
-            m_ScaleMode = CType(idx, YAxisScaleModeTypes)
+            m_ScaleMode = CType(IntValue, YAxisScaleModeTypes)
             m_RangeLabelPenNumber = info.GetInt32("YAxisRangeLabelPenNumber")
             m_HighRange = info.GetDouble("YAxisHighRange")
             m_LowRange = info.GetDouble("YAxisLowRange")
@@ -406,14 +406,14 @@ Public Class ClassYAxis
             m_LabelTextColor = CType(info.GetValue("YAxisLabelTextColor", GetType(Color)), Color)
             m_LabelSubTicks = info.GetInt32("YAxisLabelSubTicks")
             m_LabelMajorTicks = info.GetInt32("YAxisLabelMajorTicks")
-            idx = info.GetInt32("YAxisGridMajorStyle")
-            m_GridMajorStyle = CType(idx, LineStyleTypes)
+            IntValue = info.GetInt32("YAxisGridMajorStyle")
+            m_GridMajorStyle = CType(IntValue, LineStyleTypes)
             m_GridMajorStyleFactor = info.GetInt32("YAxisGridMajorStyleFactor")
             m_GridMajorColor = CType(info.GetValue("YAxisGridMajorColor", GetType(Color)), Color)
             m_GridMajorWidth = info.GetInt32("YAxisGridMajorWidth")
             m_GridMajorVisible = info.GetBoolean("YAxisGridMajorVisible")
-            idx = info.GetInt32("YAxisGridMinorStyle")
-            m_GridMinorStyle = CType(idx, LineStyleTypes)
+            IntValue = info.GetInt32("YAxisGridMinorStyle")
+            m_GridMinorStyle = CType(IntValue, LineStyleTypes)
             m_GridMinorStyleFactor = info.GetInt32("YAxisGridMinorStyleFactor")
             m_GridMinorColor = CType(info.GetValue("YAxisGridMinorColor", GetType(Color)), Color)
             m_GridMinorWidth = info.GetInt32("YAxisGridMinorWidth")
@@ -437,7 +437,7 @@ Public Class ClassYAxis
 
     Public Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext) Implements ISerializable.GetObjectData
 
-        Dim idx As Integer
+        Dim IntValue As Integer
 
         'set version number
         Dim versionNum As Integer = 3
@@ -446,10 +446,10 @@ Public Class ClassYAxis
         ' earlier keys must still be written so the existing version blocks can find them.
         info.AddValue("YAxisVersionNumber", versionNum)
         'version 1 or higher
-        idx = CType(m_ScaleMode, Integer)
+        IntValue = CType(m_ScaleMode, Integer)
         ' The enum is stored as its integer value. Renumbering the members of YAxisScaleModeTypes
         ' or LineStyleTypes therefore changes the meaning of saved data.
-        info.AddValue("YAxisScaleMode", idx)
+        info.AddValue("YAxisScaleMode", IntValue)
         info.AddValue("YAxisRangeLabelPenNumber", m_RangeLabelPenNumber)
         info.AddValue("YAxisHighRange", m_HighRange)
         info.AddValue("YAxisLowRange", m_LowRange)
@@ -458,14 +458,14 @@ Public Class ClassYAxis
         info.AddValue("YAxisLabelTextColor", m_LabelTextColor)
         info.AddValue("YAxisLabelSubTicks", m_LabelSubTicks)
         info.AddValue("YAxisLabelMajorTicks", m_LabelMajorTicks)
-        idx = CType(m_GridMajorStyle, Integer)
-        info.AddValue("YAxisGridMajorStyle", idx)
+        IntValue = CType(m_GridMajorStyle, Integer)
+        info.AddValue("YAxisGridMajorStyle", IntValue)
         info.AddValue("YAxisGridMajorStyleFactor", m_GridMajorStyleFactor)
         info.AddValue("YAxisGridMajorColor", m_GridMajorColor)
         info.AddValue("YAxisGridMajorWidth", m_GridMajorWidth)
         info.AddValue("YAxisGridMajorVisible", m_GridMajorVisible)
-        idx = CType(m_GridMinorStyle, Integer)
-        info.AddValue("YAxisGridMinorStyle", idx)
+        IntValue = CType(m_GridMinorStyle, Integer)
+        info.AddValue("YAxisGridMinorStyle", IntValue)
         info.AddValue("YAxisGridMinorStyleFactor", m_GridMinorStyleFactor)
         info.AddValue("YAxisGridMinorColor", m_GridMinorColor)
         info.AddValue("YAxisGridMinorWidth", m_GridMinorWidth)
