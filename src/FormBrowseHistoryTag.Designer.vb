@@ -23,7 +23,7 @@ Partial Class FormBrowseHistoryTag
     Friend WithEvents MenuItemExpandAll As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItemCollapseAll As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItemExpandGroup As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItemCollapsGroup As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItemCollapseGroup As System.Windows.Forms.MenuItem
     Friend WithEvents ImageListforServices As System.Windows.Forms.ImageList
     Friend WithEvents TextBoxHistoryTag As System.Windows.Forms.TextBox
     Friend WithEvents ImageListMedium As System.Windows.Forms.ImageList
@@ -49,7 +49,7 @@ Partial Class FormBrowseHistoryTag
         Me.MenuItemExpandAll = New System.Windows.Forms.MenuItem
         Me.MenuItemCollapseAll = New System.Windows.Forms.MenuItem
         Me.MenuItemExpandGroup = New System.Windows.Forms.MenuItem
-        Me.MenuItemCollapsGroup = New System.Windows.Forms.MenuItem
+        Me.MenuItemCollapseGroup = New System.Windows.Forms.MenuItem
         Me.ButtonOK = New System.Windows.Forms.Button
         Me.ImageListMedium = New System.Windows.Forms.ImageList(Me.components)
         Me.TextBoxHistoryTag = New System.Windows.Forms.TextBox
@@ -107,7 +107,7 @@ Partial Class FormBrowseHistoryTag
         '
         'ContextMenuTags
         '
-        Me.ContextMenuTags.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItemExpandAll, Me.MenuItemCollapseAll, Me.MenuItemExpandGroup, Me.MenuItemCollapsGroup})
+        Me.ContextMenuTags.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItemExpandAll, Me.MenuItemCollapseAll, Me.MenuItemExpandGroup, Me.MenuItemCollapseGroup})
         '
         'MenuItemExpandAll
         '
@@ -124,10 +124,10 @@ Partial Class FormBrowseHistoryTag
         Me.MenuItemExpandGroup.Index = 2
         Me.MenuItemExpandGroup.Text = "Expand Group"
         '
-        'MenuItemCollapsGroup
+        'MenuItemCollapseGroup
         '
-        Me.MenuItemCollapsGroup.Index = 3
-        Me.MenuItemCollapsGroup.Text = "Collapse Group"
+        Me.MenuItemCollapseGroup.Index = 3
+        Me.MenuItemCollapseGroup.Text = "Collapse Group"
         '
         'ButtonOK
         '

@@ -70,7 +70,6 @@ Public Class FormBrowseHistoryTag
         Dim Hosts() As String = Nothing
         Dim ThisNode As TreeNode
         Dim Host As String
-        Dim HostName As String
 
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
@@ -101,12 +100,10 @@ Public Class FormBrowseHistoryTag
         If Hosts Is Nothing Then Exit Sub
 
         For Each Host In Hosts
-            HostName = Host
-
-            ThisNode = RootNode.Nodes.Add(HostName)
+            ThisNode = RootNode.Nodes.Add(Host)
             ThisNode.ImageIndex = 4
             ThisNode.Tag = "NetworkNode"
-            ThisNode = ThisNode.Nodes.Add(HostName)
+            ThisNode = ThisNode.Nodes.Add(Host)
             ThisNode.ImageIndex = 1
             ThisNode.Tag = "Empty"
         Next Host
@@ -137,9 +134,9 @@ Public Class FormBrowseHistoryTag
 
     Private Sub ShowTags(ByVal NetworkNode As String, Optional ByVal DBGroup As String = "", Optional ByRef RootNode As TreeNode = Nothing)
         Dim TagGroupNode As TreeNode
-        Dim CollectionArray() As String
+        Dim DBNames() As String
         Dim TagArray() As String
-        Dim Collection As String
+        Dim DBName As String
         Dim TagName As String
 
         If GetOPCSystemsService(NetworkNode) = False Then
@@ -170,19 +167,19 @@ Public Class FormBrowseHistoryTag
                 TagGroupNode.Tag = "Tag"
             Next
         Else
-            CollectionArray = mOPCSystems.GetDBNames()
-            For Each Collection In CollectionArray
+            DBNames = mOPCSystems.GetDBNames()
+            For Each DBName In DBNames
                 If RootNode Is Nothing Then
-                    TagGroupNode = TreeViewTags.Nodes.Add(Collection)
+                    TagGroupNode = TreeViewTags.Nodes.Add(DBName)
                 Else
-                    TagGroupNode = RootNode.Nodes.Add(Collection)
+                    TagGroupNode = RootNode.Nodes.Add(DBName)
                 End If
                 TagGroupNode.ImageIndex = 10
                 TagGroupNode.Tag = "Group"
                 TagGroupNode = TagGroupNode.Nodes.Add("Group")
                 TagGroupNode.ImageIndex = 1
                 TagGroupNode.Tag = "Empty"
-            Next Collection
+            Next DBName
         End If
         EnableTagSelection = True
     End Sub
@@ -209,8 +206,8 @@ Public Class FormBrowseHistoryTag
             If ChannelServices.GetChannel(Channel.ChannelName) Is Nothing Then
                 ChannelServices.RegisterChannel(Channel, False)
             End If
-            Dim RemoteObject As String = "tcp://" & NetworkNode & ":58723/OPC Systems Interface"
-            mOPCSystems = DirectCast(Activator.GetObject(GetType(OPCSystemsInterface.IOPCSystems), RemoteObject), OPCSystemsInterface.IOPCSystems)
+            Dim ServiceUrl As String = "tcp://" & NetworkNode & ":58723/OPC Systems Interface"
+            mOPCSystems = DirectCast(Activator.GetObject(GetType(OPCSystemsInterface.IOPCSystems), ServiceUrl), OPCSystemsInterface.IOPCSystems)
             Try
                 ' Activator.GetObject only creates a proxy without contacting the server, so this
                 ' call is what proves the service answers. On failure the proxy is dropped and
@@ -317,7 +314,7 @@ Public Class FormBrowseHistoryTag
         EnableTagSelection = True
     End Sub
 
-    Private Sub MenuItemCollapsGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemCollapsGroup.Click
+    Private Sub MenuItemCollapseGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemCollapseGroup.Click
         If TreeViewTags.SelectedNode Is Nothing Then Exit Sub
         TreeViewTags.SelectedNode.Collapse()
     End Sub

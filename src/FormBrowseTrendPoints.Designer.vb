@@ -38,7 +38,7 @@ Partial Class FormBrowseTrendPoints
 		Me.MenuItemExpandAll = New System.Windows.Forms.MenuItem()
 		Me.MenuItemCollapseAll = New System.Windows.Forms.MenuItem()
 		Me.MenuItemExpandGroup = New System.Windows.Forms.MenuItem()
-		Me.MenuItemCollapsGroup = New System.Windows.Forms.MenuItem()
+		Me.MenuItemCollapseGroup = New System.Windows.Forms.MenuItem()
 		Me.ImageListforServices = New System.Windows.Forms.ImageList(Me.components)
 		Me.TreeViewServices = New System.Windows.Forms.TreeView()
 		Me.ContextMenuServices = New System.Windows.Forms.ContextMenu()
@@ -105,7 +105,7 @@ Partial Class FormBrowseTrendPoints
 		'
 		'ContextMenuTags
 		'
-		Me.ContextMenuTags.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItemAddTrendPoint, Me.MenuItem2, Me.MenuItemExpandAll, Me.MenuItemCollapseAll, Me.MenuItemExpandGroup, Me.MenuItemCollapsGroup})
+		Me.ContextMenuTags.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuItemAddTrendPoint, Me.MenuItem2, Me.MenuItemExpandAll, Me.MenuItemCollapseAll, Me.MenuItemExpandGroup, Me.MenuItemCollapseGroup})
 		'
 		'MenuItemAddTrendPoint
 		'
@@ -132,10 +132,10 @@ Partial Class FormBrowseTrendPoints
 		Me.MenuItemExpandGroup.Index = 4
 		Me.MenuItemExpandGroup.Text = "Expand Group"
 		'
-		'MenuItemCollapsGroup
+		'MenuItemCollapseGroup
 		'
-		Me.MenuItemCollapsGroup.Index = 5
-		Me.MenuItemCollapsGroup.Text = "Collapse Group"
+		Me.MenuItemCollapseGroup.Index = 5
+		Me.MenuItemCollapseGroup.Text = "Collapse Group"
 		'
 		'ImageListforServices
 		'
@@ -579,7 +579,7 @@ Partial Class FormBrowseTrendPoints
     Friend WithEvents MenuItemExpandAll As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItemCollapseAll As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItemExpandGroup As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItemCollapsGroup As System.Windows.Forms.MenuItem
+    Friend WithEvents MenuItemCollapseGroup As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItemAddTrendPoint As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
     Friend WithEvents PropertyGridPenAttributes As System.Windows.Forms.PropertyGrid

@@ -76,7 +76,7 @@ Public Class FormBrowseTrendPoints
     ''' </summary>
     Public Property Pens() As ClassPen()
         Get
-            Dim Index, TypeOfLine As Integer
+            Dim NextOrder, CurrentOrder As Integer
             Dim Pen As ClassPen
             Dim retPens(m_Pens.Count - 1) As ClassPen
             Dim RetPenCounter As Integer = 0
@@ -86,40 +86,40 @@ Public Class FormBrowseTrendPoints
 
             'Loop through all the pens and pick those that have a Trending Order specified
             'that is equivelant to the value that being sorted for
-            TypeOfLine = 0
+            CurrentOrder = 0
 
-            ' Each pass collects the pens whose TrendOrder equals TypeOfLine, then moves
-            ' TypeOfLine to the next larger TrendOrder present. Example: orders 3, -2, 1 come back
+            ' Each pass collects the pens whose TrendOrder equals CurrentOrder, then moves
+            ' CurrentOrder to the next larger TrendOrder present. Example: orders 3, -2, 1 come back
             ' as -2 (pass 0), then 1, then 3. The loop ends once every pen has been placed.
             While RetPenCounter < m_Pens.Count
                 'Loop through all the pens in the collection
                 For Each Pen In m_Pens
-                    ' Negative orders can only match in the first pass, where TypeOfLine is 0, so
+                    ' Negative orders can only match in the first pass, where CurrentOrder is 0, so
                     ' they sort together with 0.
-                    If Pen.TrendOrder = TypeOfLine Or (Pen.TrendOrder < 0 And TypeOfLine = 0) Then
+                    If Pen.TrendOrder = CurrentOrder Or (Pen.TrendOrder < 0 And CurrentOrder = 0) Then
                         retPens(RetPenCounter) = Pen
                         RetPenCounter += 1
                     End If
                 Next
 
                 'Loop through all the pens in the collection a second time
-                Index = &H7FFFFFFF   'integer max value
-                ' Index starts at Integer.MaxValue and ends as the smallest TrendOrder above
-                ' TypeOfLine.
+                NextOrder = Integer.MaxValue
+                ' NextOrder starts at Integer.MaxValue and ends as the smallest TrendOrder above
+                ' CurrentOrder.
                 For Each Pen In m_Pens
-                    If Index > Pen.TrendOrder And Pen.TrendOrder > TypeOfLine Then
-                        Index = Pen.TrendOrder
+                    If NextOrder > Pen.TrendOrder And Pen.TrendOrder > CurrentOrder Then
+                        NextOrder = Pen.TrendOrder
                     End If
                 Next
-                TypeOfLine = Index
+                CurrentOrder = NextOrder
             End While
 
             Return retPens
         End Get
         Set(ByVal Value As ClassPen())
             Dim Pen As ClassPen
-            Dim X, TypeOfLine As Integer
-            Dim Trend As ClassPen
+            Dim StoredPosition, InsertPosition As Integer
+            Dim OtherPen As ClassPen
 
             m_Pens.Clear()
             m_ColPenIndexes.Clear()
@@ -131,32 +131,32 @@ Public Class FormBrowseTrendPoints
 
                 'Check to see if the Pen is in the collection
                 'if so do nothing
-                TypeOfLine = 1
+                InsertPosition = 1
                 ' A missing key reads back as Nothing, which becomes 0 in an Integer, so 1 or more
                 ' means the tag is already a pen and is skipped.
-                X = m_ColPenIndexes(Pen.TagPath)
+                StoredPosition = m_ColPenIndexes(Pen.TagPath)
 
-                If X >= 1 Then
+                If StoredPosition >= 1 Then
                     Continue For
                 End If
 
-                ' TypeOfLine counts the pens whose TrendOrder is not above the new pen's and
+                ' InsertPosition counts the pens whose TrendOrder is not above the new pen's and
                 ' becomes its 1-based position. Every pen with a larger TrendOrder moves down one
                 ' place, so its stored index rises by 1. Example: with orders 1 and 3 present, a
                 ' new order-2 pen takes position 2 and the order-3 pen goes from 2 to 3.
-                For Each Trend In m_Pens
-                    If Pen.TrendOrder < Trend.TrendOrder Then
-                        X = Me.m_ColPenIndexes(Trend.TagPath)
-                        m_ColPenIndexes.Item(Trend.TagPath) = X + 1
+                For Each OtherPen In m_Pens
+                    If Pen.TrendOrder < OtherPen.TrendOrder Then
+                        StoredPosition = Me.m_ColPenIndexes(OtherPen.TagPath)
+                        m_ColPenIndexes.Item(OtherPen.TagPath) = StoredPosition + 1
                     Else
-                        TypeOfLine += 1
+                        InsertPosition += 1
                     End If
                 Next
 
                 'Add in the pen
-                m_ColPenIndexes.Add(Pen.TagPath, TypeOfLine)
+                m_ColPenIndexes.Add(Pen.TagPath, InsertPosition)
                 ' The 1-based position minus one is the ArrayList index.
-                m_Pens.Insert(TypeOfLine - 1, Pen)
+                m_Pens.Insert(InsertPosition - 1, Pen)
             Next
 
             ' Rebuild the list view from m_Pens so its order matches the new ordering.
@@ -444,7 +444,7 @@ Public Class FormBrowseTrendPoints
             TemporaryNode.ImageIndex = 6
             TemporaryNode.Tag = "TagYanwer2719KE"
 
-            Dim tempRootNode As TreeNode = TemporaryNode.Nodes.Add("Empty")
+            TemporaryNode.Nodes.Add("Empty")
 
             TagNodes(TagsCounter) = TemporaryNode
             TagsCounter += 1
@@ -467,9 +467,9 @@ Public Class FormBrowseTrendPoints
 
             TemporaryNode.ImageIndex = 0
             TemporaryNode.Tag = "GroupYanwer2719KE"
-            Dim tempRootNode As TreeNode = TemporaryNode.Nodes.Add("Group")
-            tempRootNode.ImageIndex = 1
-            tempRootNode.Tag = "Empty"
+            Dim PlaceholderNode As TreeNode = TemporaryNode.Nodes.Add("Group")
+            PlaceholderNode.ImageIndex = 1
+            PlaceholderNode.Tag = "Empty"
         Next
 
     End Sub
@@ -569,9 +569,9 @@ Public Class FormBrowseTrendPoints
             TemporaryNode = RootNode.Nodes.Add(OPCServerPath)
             TemporaryNode.ImageIndex = 12
             TemporaryNode.Tag = "OPCServerYanwer2719KE"
-            Dim tempRootNode As TreeNode = TemporaryNode.Nodes.Add(OPCServerPath)
-            tempRootNode.ImageIndex = 12
-            tempRootNode.Tag = "Empty"
+            Dim PlaceholderNode As TreeNode = TemporaryNode.Nodes.Add(OPCServerPath)
+            PlaceholderNode.ImageIndex = 12
+            PlaceholderNode.Tag = "Empty"
 
         Next
 
@@ -660,9 +660,9 @@ Public Class FormBrowseTrendPoints
         End If
 
         'Show the Parameters on the Root Node
-        Dim TagNames() As String
+        Dim ParameterNames() As String
 
-        TagNames = CType(mOPCSystems.GetTrendPointParameterNames(GroupPath, NodeTagPath), String())
+        ParameterNames = CType(mOPCSystems.GetTrendPointParameterNames(GroupPath, NodeTagPath), String())
 
         EnableTagSelection = False
 
@@ -674,7 +674,7 @@ Public Class FormBrowseTrendPoints
         End If
 
         Dim TemporaryNode As TreeNode
-        For Each Parameter In TagNames
+        For Each Parameter In ParameterNames
             TemporaryNode = RootNode.Nodes.Add(Parameter)
 
             'Set the image of the parameter
@@ -726,7 +726,7 @@ Public Class FormBrowseTrendPoints
     ''' </summary>
     Private Function GetOPCSystemsService(ByVal NetworkNode As String) As Boolean
         'Use service of local computer or remote, control if need to retrieve service on certain machine or local
-        Dim Host As String
+        Dim ServiceUrl As String
 
         If mOPCSystems IsNot Nothing = True And NetworkNode = ServiceNodeRetrieved Then Return True
         ' Recorded before connecting. On failure mOPCSystems stays Nothing, so the next call with
@@ -747,11 +747,11 @@ Public Class FormBrowseTrendPoints
 
         'Get the Service
         Try
-            Host = "tcp://" & NetworkNode & ":58723/OPC Systems Interface"
+            ServiceUrl = "tcp://" & NetworkNode & ":58723/OPC Systems Interface"
 
             ' Activator.GetObject only builds a remoting proxy without contacting the server, so
             ' the GetVersion call below is what shows the service answers.
-            mOPCSystems = CType(Activator.GetObject(GetType(IOPCSystems), Host), IOPCSystems)
+            mOPCSystems = CType(Activator.GetObject(GetType(IOPCSystems), ServiceUrl), IOPCSystems)
             Try
                 m_OPCSystemsVersion = mOPCSystems.GetVersion
             Catch ex As Exception
@@ -868,9 +868,9 @@ Public Class FormBrowseTrendPoints
                     TemporaryNode = e.Node.Nodes.Add("RemoteOPC")
                     TemporaryNode.ImageIndex = 13
                     TemporaryNode.Tag = "DirectOPCYanwer2719KE"
-                    Dim tempRootNode As TreeNode = TemporaryNode.Nodes.Add("RemoteOPC")
-                    tempRootNode.ImageIndex = 13
-                    tempRootNode.Tag = "Empty"
+                    Dim PlaceholderNode As TreeNode = TemporaryNode.Nodes.Add("RemoteOPC")
+                    PlaceholderNode.ImageIndex = 13
+                    PlaceholderNode.Tag = "Empty"
                 End If
 
                 If e.Node.Text = "RemoteOPC" Then
@@ -893,10 +893,8 @@ Public Class FormBrowseTrendPoints
 
             'Expand the Node with first level search.
 
-            If e.Node.FirstNode.Tag = "Empty" Then
-                'Must expand node add  Actual tags the for selected device
-                e.Node.Nodes.Remove(e.Node.FirstNode)
-            End If
+            'Must expand node add  Actual tags the for selected device
+            e.Node.Nodes.Remove(e.Node.FirstNode)
 
             ' Only reached while the placeholder was still present, so each OPC server or folder
             ' is browsed once; later expansions reuse the loaded children.
@@ -978,7 +976,7 @@ Public Class FormBrowseTrendPoints
 
                 'Loop though the branches and load the collection
                 'Add the Directory Branches to the Browse List
-                Dim DirectoryBranchToAdd, FolderDirectoryBranch As String
+                Dim BranchName, BranchID As String
                 Dim TemporaryTreeNode As TreeNode
                 Dim OPCBranchIndex As Integer
                 If OPCBranches IsNot Nothing Then
@@ -997,16 +995,16 @@ Public Class FormBrowseTrendPoints
                     If OPCBranches.GetLength(0) > 1 Then
                         While OPCBranchIndex < OPCBranches.GetLength(0) - 1
                             'Get the next two strings
-                            DirectoryBranchToAdd = OPCBranches(OPCBranchIndex)
+                            BranchName = OPCBranches(OPCBranchIndex)
                             OPCBranchIndex += 1
-                            FolderDirectoryBranch = OPCBranches(OPCBranchIndex)
+                            BranchID = OPCBranches(OPCBranchIndex)
                             OPCBranchIndex += 1
 
 
                             'Add new Directory Branch to Tree
-                            TemporaryTreeNode = e.Node.Nodes.Add(DirectoryBranchToAdd)
+                            TemporaryTreeNode = e.Node.Nodes.Add(BranchName)
                             TemporaryTreeNode.ImageIndex = 0
-                            TemporaryTreeNode.Tag = "Folder!" & FolderDirectoryBranch
+                            TemporaryTreeNode.Tag = "Folder!" & BranchID
                             TemporaryTreeNode = TemporaryTreeNode.Nodes.Add("Empty")
                             TemporaryTreeNode.ImageIndex = 1
                             TemporaryTreeNode.Tag = "Empty"
@@ -1045,12 +1043,11 @@ Public Class FormBrowseTrendPoints
                 End If
 
 
-                Dim ParseStringCounter As Integer = 0
                 OPCBranchIndex = 0
 
                 'Add the OPC items to the tree
-                Dim TagNaname As String
-                Dim TagLeafName As String
+                Dim ItemName As String
+                Dim ItemID As String
 
 
                 Try
@@ -1060,16 +1057,16 @@ Public Class FormBrowseTrendPoints
                     If OPCTags.GetLength(0) > 1 Then
                         While OPCBranchIndex < OPCTags.GetLength(0) - 1
                             'Get the next two strings
-                            TagNaname = OPCTags(OPCBranchIndex)
+                            ItemName = OPCTags(OPCBranchIndex)
                             OPCBranchIndex += 1
-                            TagLeafName = OPCTags(OPCBranchIndex)
+                            ItemID = OPCTags(OPCBranchIndex)
                             OPCBranchIndex += 1
 
 
                             'Add new Tag Name to Tree
-                            TemporaryTreeNode = e.Node.Nodes.Add(TagNaname)
+                            TemporaryTreeNode = e.Node.Nodes.Add(ItemName)
                             TemporaryTreeNode.ImageIndex = 8
-                            TemporaryTreeNode.Tag = TagLeafName
+                            TemporaryTreeNode.Tag = ItemID
                         End While
                     End If
                 Catch ex As Exception
@@ -1153,20 +1150,11 @@ Public Class FormBrowseTrendPoints
 
                 Else
                     'Check to see if the Tagname is a Folder
-                    Dim AddFolder As String = CType(e.Node.Tag, String)
+                    Dim NodeTagText As String = CType(e.Node.Tag, String)
                     ' Folders leave TextBoxPenToAdd unchanged.
-                    If Not AddFolder.StartsWith("Folder!") Then
+                    If Not NodeTagText.StartsWith("Folder!") Then
 
-                        Dim nodename As String
-
-                        'Return the full Tagname of the node
-                        nodename = CType(e.Node.Tag, String)
-
-                        Dim TagFullPath As String
-
-                        TagFullPath = nodename
-
-                        TextBoxPenToAdd.Text = TagFullPath
+                        TextBoxPenToAdd.Text = NodeTagText
 
                         'Update the tag
                         UpdateFinalTag()
@@ -1263,7 +1251,7 @@ Public Class FormBrowseTrendPoints
         EnableTagSelection = True
     End Sub
 
-    Private Sub MenuItemCollapsGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemCollapsGroup.Click
+    Private Sub MenuItemCollapseGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemCollapseGroup.Click
         TreeViewTags.SelectedNode.Collapse()
     End Sub
 
@@ -1345,8 +1333,6 @@ Public Class FormBrowseTrendPoints
         'Set the other controls visible
         LabelDirectOPCAccessPath.Visible = CheckBoxDirectOPC.Checked
         TextBoxDirectOPCAccessPath.Visible = CheckBoxDirectOPC.Checked
-        LabelDirectOPCAccessPath.Visible = CheckBoxDirectOPC.Checked
-        TextBoxDirectOPCAccessPath.Visible = CheckBoxDirectOPC.Checked
         LabelDirectOPCUpdateRate.Visible = CheckBoxDirectOPC.Checked
         TextBoxDirectOPCUpdateRate.Visible = CheckBoxDirectOPC.Checked
         LabelDirectOPCUpdateRateSeconds.Visible = CheckBoxDirectOPC.Checked
@@ -1371,15 +1357,15 @@ Public Class FormBrowseTrendPoints
 
         'Get the Pen Tagname
         Dim tagName As String = TextBoxFinalTag.Text
-        Dim MishellaniousTagDescription, Description, Units As String
-        Dim ConstantIndex As Integer
-        Dim ValueInserted As Boolean
+        Dim ShortTagName, Description, Units As String
+        Dim PartIndex As Integer
+        Dim HasTagName As Boolean
         Dim Pen As ClassPen
         Dim PenIndex As Integer
 
 
         'Get the descriptive name of the Pen
-        MishellaniousTagDescription = GetShortNameFromTag(TextBoxFinalTag.Text)
+        ShortTagName = GetShortNameFromTag(TextBoxFinalTag.Text)
 
         'Check to see if the Pen is in the collection
         'if so do nothing
@@ -1393,36 +1379,36 @@ Public Class FormBrowseTrendPoints
             If Pen.TrendOrder > TrendOrder Then TrendOrder = Pen.TrendOrder
         Next
 
-        Dim ColTrackPath As String
+        Dim GroupPath As String
         ' The short name is split on "." and its last part is dropped. The second-to-last part is
         ' the tag and the parts before it form its group path. Example: "Area1.Pump.Flow.Value"
         ' queries tag "Flow" in group "Area1.Pump"; "Flow.Value" queries "Flow" with group "". A
         ' name without a dot gets empty Description and Units.
-        Dim NameStrings() As String = Split(MishellaniousTagDescription, ".")
+        Dim NameStrings() As String = Split(ShortTagName, ".")
 
-        ValueInserted = False
+        HasTagName = False
         If NameStrings.GetLength(0) > 2 Then
             Units = NameStrings(NameStrings.GetLength(0) - 2)
-            ColTrackPath = NameStrings(0)
-            For ConstantIndex = 1 To NameStrings.GetLength(0) - 3
-                ColTrackPath += "." & NameStrings(ConstantIndex)
+            GroupPath = NameStrings(0)
+            For PartIndex = 1 To NameStrings.GetLength(0) - 3
+                GroupPath += "." & NameStrings(PartIndex)
             Next
-            ValueInserted = True
+            HasTagName = True
         ElseIf NameStrings.GetLength(0) = 2 Then
             Units = NameStrings(0)
-            ColTrackPath = ""
-            ValueInserted = True
+            GroupPath = ""
+            HasTagName = True
         Else
             Units = ""
-            ColTrackPath = ""
-            ValueInserted = False
+            GroupPath = ""
+            HasTagName = False
         End If
 
-        If ValueInserted = True Then
+        If HasTagName = True Then
             ' Units still holds the tag name here; the next line replaces it with the Units
             ' parameter value.
-            Description = CStr(mOPCSystems.GetTag_Parameter_Value("Value", "Desc", Units, ColTrackPath))
-            Units = CStr(mOPCSystems.GetTag_Parameter_Value("Value", "Units", Units, ColTrackPath))
+            Description = CStr(mOPCSystems.GetTag_Parameter_Value("Value", "Desc", Units, GroupPath))
+            Units = CStr(mOPCSystems.GetTag_Parameter_Value("Value", "Units", Units, GroupPath))
         Else
             Description = ""
             Units = ""
@@ -1498,22 +1484,22 @@ Public Class FormBrowseTrendPoints
     ''' several pens at once stays consistent.
     ''' </summary>
     Private Sub MenuItemDeleteTags_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItemDeleteTags.Click
-        Dim PenIndex, PenIndex2, X As Integer
-        Dim ToDeletePen, Pen2Rearrange As ClassPen
-        Dim temListViewItem As ListViewItem
+        Dim PenIndex, PenIndex2, StoredPosition As Integer
+        Dim ToDeletePen, LaterPen As ClassPen
+        Dim SelectedListItem As ListViewItem
 
         'Delete the selected Tags from the collection
-        For Each temListViewItem In ListViewTrendPointsToAdd.SelectedItems
+        For Each SelectedListItem In ListViewTrendPointsToAdd.SelectedItems
             'Delete each Pen
 
             'Check to see if pen exists
-            PenIndex = m_ColPenIndexes(temListViewItem.Text)
+            PenIndex = m_ColPenIndexes(SelectedListItem.Text)
             If PenIndex > 0 Then
                 'Adjust the other pen indexes
                 For PenIndex2 = PenIndex To m_Pens.Count - 1
-                    Pen2Rearrange = CType(m_Pens.Item(PenIndex2), ClassPen)
-                    X = Me.m_ColPenIndexes(Pen2Rearrange.TagPath)
-                    m_ColPenIndexes.Item(Pen2Rearrange.TagPath) = X - 1
+                    LaterPen = CType(m_Pens.Item(PenIndex2), ClassPen)
+                    StoredPosition = Me.m_ColPenIndexes(LaterPen.TagPath)
+                    m_ColPenIndexes.Item(LaterPen.TagPath) = StoredPosition - 1
                 Next
 
                 'Remove the pen
@@ -1625,9 +1611,9 @@ Public Class FormBrowseTrendPoints
 
             'Import a pen file
             Dim data As String
-            Dim Penstmp() As String
+            Dim LineFields() As String
             Dim TagPath As String
-            Dim ZipCode As Integer
+            Dim BackslashIndex As Integer
             Dim TagFullPath As String
             Dim HeaderItem As String
             Dim Pen As ClassPen = Nothing
@@ -1648,10 +1634,10 @@ Public Class FormBrowseTrendPoints
             Dim LineStyleIndex As Integer = -1
             Dim LineDepthPercentIndex As Integer = -1
             Dim LineBorderStyleIndex As Integer = -1
-            Dim LineBorderStylePercentFactorIndex As Integer = -1
+            Dim LineBorderStyleFactorIndex As Integer = -1
             Dim LineBorderColorIndex As Integer = -1
             Dim LineBorderWidthIndex As Integer = -1
-            Dim LineFillColorategoryIndex As Integer = -1
+            Dim LineFillColorIndex As Integer = -1
             Dim MarkerStyleIndex As Integer = -1
             Dim MarkerSizeIndex As Integer = -1
             Dim MarkerBorderColorIndex As Integer = -1
@@ -1661,7 +1647,7 @@ Public Class FormBrowseTrendPoints
             Dim HistoryStatProcessingIndex As Integer = -1
             Dim PenIndex As Integer
 
-            Dim StringCounter As Integer = 0
+            Dim ColumnIndex As Integer = 0
 
             'Clear out the PropertyGrid
             PropertyGridPenAttributes.SelectedObject = Nothing
@@ -1672,80 +1658,80 @@ Public Class FormBrowseTrendPoints
 
                 'Read the header line
                 data = reader.ReadLine()
-                Penstmp = data.Split(","c)
+                LineFields = data.Split(","c)
 
                 ' Each known header records its 0-based column index. Columns not present stay at
                 ' -1, and the matching setting is left unchanged.
-                For Each HeaderItem In Penstmp
+                For Each HeaderItem In LineFields
                     Select Case HeaderItem
                         Case "Tag"
-                            TagIndex = StringCounter
+                            TagIndex = ColumnIndex
                         Case "Description"
-                            DescriptionIndex = StringCounter
+                            DescriptionIndex = ColumnIndex
                         Case "Units"
-                            UnitsIndex = StringCounter
+                            UnitsIndex = ColumnIndex
 
                         Case "Y Axis High Range"
-                            HighRangeIndex = StringCounter
+                            HighRangeIndex = ColumnIndex
                         Case "Y Axis Low Range"
-                            LowRangeIndex = StringCounter
+                            LowRangeIndex = ColumnIndex
                         Case "Gain"
-                            GainIndex = StringCounter
+                            GainIndex = ColumnIndex
                         Case "Offset"
-                            OffsetIndex = StringCounter
+                            OffsetIndex = ColumnIndex
                         Case "Trend Order"
-                            TrendOrderIndex = StringCounter
+                            TrendOrderIndex = ColumnIndex
                         Case "Stacked Chart Number"
-                            StackedChartNumberIndex = StringCounter
+                            StackedChartNumberIndex = ColumnIndex
                         Case "Show Y Axis Labels"
-                            ShowYAxisLabelsIndex = StringCounter
+                            ShowYAxisLabelsIndex = ColumnIndex
 
                         Case "Line Style"
-                            LineStyleIndex = StringCounter
+                            LineStyleIndex = ColumnIndex
                         Case "Line Depth"
-                            LineDepthPercentIndex = StringCounter
+                            LineDepthPercentIndex = ColumnIndex
 
                         Case "Line Border Style"
-                            LineBorderStyleIndex = StringCounter
+                            LineBorderStyleIndex = ColumnIndex
                         Case "Line Border Style Factor"
-                            LineBorderStylePercentFactorIndex = StringCounter
+                            LineBorderStyleFactorIndex = ColumnIndex
                         Case "Line Border Color"
-                            LineBorderColorIndex = StringCounter
+                            LineBorderColorIndex = ColumnIndex
                         Case "Line Border Width"
-                            LineBorderWidthIndex = StringCounter
+                            LineBorderWidthIndex = ColumnIndex
 
                         Case "Line Fill Color"
-                            LineFillColorategoryIndex = StringCounter
+                            LineFillColorIndex = ColumnIndex
 
                         Case "Marker Style"
-                            MarkerStyleIndex = StringCounter
+                            MarkerStyleIndex = ColumnIndex
                         Case "Marker Size"
-                            MarkerSizeIndex = StringCounter
+                            MarkerSizeIndex = ColumnIndex
                         Case "Marker Border Color"
-                            MarkerBorderColorIndex = StringCounter
+                            MarkerBorderColorIndex = ColumnIndex
                         Case "Marker Fill Color"
-                            MarkerFillColorIndex = StringCounter
+                            MarkerFillColorIndex = ColumnIndex
 
                         Case "Show Values"
-                            ShowValuesIndex = StringCounter
+                            ShowValuesIndex = ColumnIndex
 
                         Case "Visible"
-                            VisibleIndex = StringCounter
+                            VisibleIndex = ColumnIndex
 
                         Case "Legend Value Format"
-                            LegendValueFormatIndex = StringCounter
+                            LegendValueFormatIndex = ColumnIndex
 
 
                         Case "History Tag"
-                            HistoryTagIndex = StringCounter
+                            HistoryTagIndex = ColumnIndex
 
                         Case "History Statistics Processing"
-                            HistoryStatProcessingIndex = StringCounter
+                            HistoryStatProcessingIndex = ColumnIndex
 
                     End Select
 
 
-                    StringCounter += 1
+                    ColumnIndex += 1
                 Next
 
                 'Check to see if the minimum number of columns is present
@@ -1762,10 +1748,10 @@ Public Class FormBrowseTrendPoints
                     data = reader.ReadLine()
                     If Not data Is Nothing AndAlso data.Length > 0 Then
                         'Split the line for parsing
-                        Penstmp = data.Split(","c)
+                        LineFields = data.Split(","c)
 
                         'Get the Pen Name
-                        TagFullPath = Penstmp(TagIndex)
+                        TagFullPath = LineFields(TagIndex)
 
                         'Check to see the pen exists in the list
                         'if so do not import
@@ -1782,7 +1768,7 @@ Public Class FormBrowseTrendPoints
                         Next
 
                         If FoundPen = False Then
-                            'Seperate the Tag string for the path and the zip code
+                            'Seperate the Tag string for the path and the node name
 
                             If TagFullPath.StartsWith("\\") Then
                                 ' A "\\node\path" tag keeps its full text as TagPath and uses the
@@ -1793,11 +1779,11 @@ Public Class FormBrowseTrendPoints
                                 'Remove any leading \\
                                 TagPath = TagPath.Remove(0, 2)
 
-                                'Extract the zipcode location from the Tag
-                                ZipCode = TagPath.IndexOf("\")
-                                If ZipCode > 0 Then
+                                'Find the backslash that ends the node name
+                                BackslashIndex = TagPath.IndexOf("\")
+                                If BackslashIndex > 0 Then
                                     'Remove the leading tag node path and return the host of the path
-                                    TagPath = TagPath.Remove(ZipCode)
+                                    TagPath = TagPath.Remove(BackslashIndex)
                                 Else
                                     MessageBox.Show(TagFullPath & " is invalid", "Network Tag Name Invalid", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     Try
@@ -1817,26 +1803,26 @@ Public Class FormBrowseTrendPoints
                         End If
 
                         If DescriptionIndex > -1 Then
-                            Pen.Description = Penstmp(DescriptionIndex)
+                            Pen.Description = LineFields(DescriptionIndex)
                         End If
                         If UnitsIndex > -1 Then
-                            Pen.Units = Penstmp(UnitsIndex)
+                            Pen.Units = LineFields(UnitsIndex)
                         End If
 
                         ' Val reads the leading number with "." as the decimal separator
                         ' regardless of culture, and gives 0 for text that is not numeric.
-                        If HighRangeIndex > -1 Then Pen.YAxisRangeHigh = Val(Penstmp(HighRangeIndex))
-                        If LowRangeIndex > -1 Then Pen.YAxisRangeLow = Val(Penstmp(LowRangeIndex))
+                        If HighRangeIndex > -1 Then Pen.YAxisRangeHigh = Val(LineFields(HighRangeIndex))
+                        If LowRangeIndex > -1 Then Pen.YAxisRangeLow = Val(LineFields(LowRangeIndex))
 
-                        If GainIndex > -1 Then Pen.Gain = Val(Penstmp(GainIndex))
-                        If OffsetIndex > -1 Then Pen.Offset = Val(Penstmp(OffsetIndex))
+                        If GainIndex > -1 Then Pen.Gain = Val(LineFields(GainIndex))
+                        If OffsetIndex > -1 Then Pen.Offset = Val(LineFields(OffsetIndex))
                         ' CInt rounds halves to even, so 2.5 gives 2.
-                        If TrendOrderIndex > -1 Then Pen.TrendOrder = CInt(Val(Penstmp(TrendOrderIndex)))
-                        If StackedChartNumberIndex > -1 Then Pen.StackedChartNumber = CInt(Val(Penstmp(StackedChartNumberIndex)))
+                        If TrendOrderIndex > -1 Then Pen.TrendOrder = CInt(Val(LineFields(TrendOrderIndex)))
+                        If StackedChartNumberIndex > -1 Then Pen.StackedChartNumber = CInt(Val(LineFields(StackedChartNumberIndex)))
                         If ShowYAxisLabelsIndex > -1 Then
                             ' TagFullPath is reused as scratch text from here on; the pen's tag is
                             ' already set.
-                            TagFullPath = Penstmp(ShowYAxisLabelsIndex)
+                            TagFullPath = LineFields(ShowYAxisLabelsIndex)
                             ' Booleans: "1", or "TRUE" in any case, gives True. Anything else,
                             ' including empty, gives False.
                             If TagFullPath = "1" Then
@@ -1853,7 +1839,7 @@ Public Class FormBrowseTrendPoints
 
                         'Import the Line Information
                         If LineStyleIndex > -1 Then
-                            TagFullPath = Penstmp(LineStyleIndex)
+                            TagFullPath = LineFields(LineStyleIndex)
                             ' Unknown style names fall back to a default instead of failing the
                             ' row.
                             Select Case TagFullPath
@@ -1871,11 +1857,11 @@ Public Class FormBrowseTrendPoints
 
                         End If
 
-                        If LineDepthPercentIndex > -1 Then Pen.LineDepthPercent = Val(Penstmp(LineDepthPercentIndex))
+                        If LineDepthPercentIndex > -1 Then Pen.LineDepthPercent = Val(LineFields(LineDepthPercentIndex))
 
 
                         If LineBorderStyleIndex > -1 Then
-                            TagFullPath = Penstmp(LineBorderStyleIndex)
+                            TagFullPath = LineFields(LineBorderStyleIndex)
                             Select Case TagFullPath
                                 Case "Dash"
                                     Pen.LineBorderStyle = ClassPen.LineBorderStyleTypes.Dash
@@ -1893,18 +1879,18 @@ Public Class FormBrowseTrendPoints
 
                         End If
 
-                        If LineBorderStylePercentFactorIndex > -1 Then Pen.LineBorderStyleFactor = CInt(Val(Penstmp(LineBorderStylePercentFactorIndex)))
+                        If LineBorderStyleFactorIndex > -1 Then Pen.LineBorderStyleFactor = CInt(Val(LineFields(LineBorderStyleFactorIndex)))
 
                         ' CSVExport writes colors as names or as #RRGGBB, which FromHtml reads back.
-                        If LineBorderColorIndex > -1 Then Pen.LineBorderColor = ColorTranslator.FromHtml(Penstmp(LineBorderColorIndex))
+                        If LineBorderColorIndex > -1 Then Pen.LineBorderColor = ColorTranslator.FromHtml(LineFields(LineBorderColorIndex))
 
-                        If LineBorderWidthIndex > -1 Then Pen.LineBorderWidth = CInt(Val(Penstmp(LineBorderWidthIndex)))
+                        If LineBorderWidthIndex > -1 Then Pen.LineBorderWidth = CInt(Val(LineFields(LineBorderWidthIndex)))
 
-                        If LineFillColorategoryIndex > -1 Then Pen.LineFillColor = ColorTranslator.FromHtml(Penstmp(LineFillColorategoryIndex))
+                        If LineFillColorIndex > -1 Then Pen.LineFillColor = ColorTranslator.FromHtml(LineFields(LineFillColorIndex))
 
 
                         If MarkerStyleIndex > -1 Then
-                            TagFullPath = Penstmp(MarkerStyleIndex)
+                            TagFullPath = LineFields(MarkerStyleIndex)
                             Select Case TagFullPath
                                 Case "Bar"
                                     Pen.MarkerStyle = ClassPen.MarkerStyleTypes.Bar
@@ -1936,20 +1922,20 @@ Public Class FormBrowseTrendPoints
                         End If
 
                         If MarkerSizeIndex > -1 Then
-                            Pen.MarkerSize = Val(Penstmp(MarkerSizeIndex))
+                            Pen.MarkerSize = Val(LineFields(MarkerSizeIndex))
                         End If
 
                         If MarkerBorderColorIndex > -1 Then
-                            Pen.MarkerBorderColor = ColorTranslator.FromHtml(Penstmp(MarkerBorderColorIndex))
+                            Pen.MarkerBorderColor = ColorTranslator.FromHtml(LineFields(MarkerBorderColorIndex))
                         End If
 
                         If MarkerFillColorIndex > -1 Then
-                            Pen.MarkerFillColor = ColorTranslator.FromHtml(Penstmp(MarkerFillColorIndex))
+                            Pen.MarkerFillColor = ColorTranslator.FromHtml(LineFields(MarkerFillColorIndex))
                         End If
 
 
                         If ShowValuesIndex > -1 Then
-                            TagFullPath = Penstmp(ShowValuesIndex)
+                            TagFullPath = LineFields(ShowValuesIndex)
                             If TagFullPath = "1" Then
                                 Pen.ShowValues = True
                             Else
@@ -1964,7 +1950,7 @@ Public Class FormBrowseTrendPoints
                         End If
 
                         If VisibleIndex > -1 Then
-                            TagFullPath = Penstmp(VisibleIndex)
+                            TagFullPath = LineFields(VisibleIndex)
                             If TagFullPath = "1" Then
                                 Pen.Visible = True
                             Else
@@ -1979,7 +1965,7 @@ Public Class FormBrowseTrendPoints
                         End If
 
                         If LegendValueFormatIndex > -1 Then
-                            TagFullPath = Penstmp(LegendValueFormatIndex)
+                            TagFullPath = LineFields(LegendValueFormatIndex)
 
                             'Very important.  Remove the single quotes encapsulating the date numeric conversion
                             TagFullPath = TagFullPath.Replace("'", "")
@@ -1990,11 +1976,11 @@ Public Class FormBrowseTrendPoints
                         End If
 
                         If HistoryTagIndex > -1 Then
-                            Pen.HistoryTag = Penstmp(HistoryTagIndex)
+                            Pen.HistoryTag = LineFields(HistoryTagIndex)
                         End If
 
                         If HistoryStatProcessingIndex > -1 Then
-                            TagFullPath = Penstmp(HistoryStatProcessingIndex)
+                            TagFullPath = LineFields(HistoryStatProcessingIndex)
                             Select Case TagFullPath
                                 Case "Avg"
                                     Pen.HistoryStatProcessing = ClassPen.TypeOfStatProcessTypes.Avg
@@ -2051,7 +2037,7 @@ Public Class FormBrowseTrendPoints
         Dim writer As IO.StreamWriter = Nothing
         Dim data, penstr, CfgFileName As String
         Dim Pen As ClassPen
-        Dim LineColor As String
+        Dim ColorText As String
 
         SaveFileDialog_ExportCSV.FileName = ""
         If SaveFileDialog_ExportCSV.ShowDialog = DialogResult.OK Then
@@ -2130,17 +2116,17 @@ Public Class FormBrowseTrendPoints
                         ' Color.ToString gives "Color [Red]" for a named color; stripping the
                         ' wrapper leaves "Red" for import. Other colors are written as #RRGGBB,
                         ' which holds no comma.
-                        LineColor = If(Pen.LineBorderColor.IsNamedColor, Pen.LineBorderColor.ToString, ColorTranslator.ToHtml(Pen.LineBorderColor))
-                        LineColor = LineColor.Replace("Color [", "")
-                        LineColor = LineColor.Replace("]", "")
-                        penstr &= "," & LineColor
+                        ColorText = If(Pen.LineBorderColor.IsNamedColor, Pen.LineBorderColor.ToString, ColorTranslator.ToHtml(Pen.LineBorderColor))
+                        ColorText = ColorText.Replace("Color [", "")
+                        ColorText = ColorText.Replace("]", "")
+                        penstr &= "," & ColorText
 
                         penstr &= "," & Pen.LineBorderWidth.ToString("0")
 
-                        LineColor = If(Pen.LineFillColor.IsNamedColor, Pen.LineFillColor.ToString, ColorTranslator.ToHtml(Pen.LineFillColor))
-                        LineColor = LineColor.Replace("Color [", "")
-                        LineColor = LineColor.Replace("]", "")
-                        penstr &= "," & LineColor
+                        ColorText = If(Pen.LineFillColor.IsNamedColor, Pen.LineFillColor.ToString, ColorTranslator.ToHtml(Pen.LineFillColor))
+                        ColorText = ColorText.Replace("Color [", "")
+                        ColorText = ColorText.Replace("]", "")
+                        penstr &= "," & ColorText
 
                         Select Case Pen.MarkerStyle
                             Case ClassPen.MarkerStyleTypes.Bar
@@ -2173,15 +2159,15 @@ Public Class FormBrowseTrendPoints
 
                         penstr &= "," & Pen.MarkerSize.ToString("0")
 
-                        LineColor = If(Pen.MarkerBorderColor.IsNamedColor, Pen.MarkerBorderColor.ToString, ColorTranslator.ToHtml(Pen.MarkerBorderColor))
-                        LineColor = LineColor.Replace("Color [", "")
-                        LineColor = LineColor.Replace("]", "")
-                        penstr &= "," & LineColor
+                        ColorText = If(Pen.MarkerBorderColor.IsNamedColor, Pen.MarkerBorderColor.ToString, ColorTranslator.ToHtml(Pen.MarkerBorderColor))
+                        ColorText = ColorText.Replace("Color [", "")
+                        ColorText = ColorText.Replace("]", "")
+                        penstr &= "," & ColorText
 
-                        LineColor = If(Pen.MarkerFillColor.IsNamedColor, Pen.MarkerFillColor.ToString, ColorTranslator.ToHtml(Pen.MarkerFillColor))
-                        LineColor = LineColor.Replace("Color [", "")
-                        LineColor = LineColor.Replace("]", "")
-                        penstr &= "," & LineColor
+                        ColorText = If(Pen.MarkerFillColor.IsNamedColor, Pen.MarkerFillColor.ToString, ColorTranslator.ToHtml(Pen.MarkerFillColor))
+                        ColorText = ColorText.Replace("Color [", "")
+                        ColorText = ColorText.Replace("]", "")
+                        penstr &= "," & ColorText
 
 
                         If Pen.ShowValues = True Then
@@ -2241,7 +2227,7 @@ Public Class FormBrowseTrendPoints
     ''' tag without a second backslash gives "". Local tags come back unchanged.
     ''' </summary>
     Private Function GetShortNameFromTag(ByVal TagName As String) As String
-        Dim tagIndex As Integer
+        Dim BackslashIndex As Integer
 
         GetShortNameFromTag = TagName
 
@@ -2250,13 +2236,13 @@ Public Class FormBrowseTrendPoints
             'This is a network tag
             GetShortNameFromTag = GetShortNameFromTag.Remove(0, 2)
 
-            'Extract the zipcode location from the Tag
-            tagIndex = GetShortNameFromTag.IndexOf("\")
-            If tagIndex > 0 Then
+            'Find the backslash that ends the node name
+            BackslashIndex = GetShortNameFromTag.IndexOf("\")
+            If BackslashIndex > 0 Then
 
                 'Pull the local nodename from the Tagname by removing the top level
 
-                GetShortNameFromTag = GetShortNameFromTag.Remove(0, tagIndex + 1)
+                GetShortNameFromTag = GetShortNameFromTag.Remove(0, BackslashIndex + 1)
 
             Else
 
@@ -2331,9 +2317,7 @@ Public Class FormBrowseTrendPoints
             strTempFinalTag &= ":DirectOPCDataType:" & DataType
 
             'Add the access path
-            Dim DirectOPCAccessPath As String = ""
-            DirectOPCAccessPath = TextBoxDirectOPCAccessPath.Text
-            strTempFinalTag &= ":DirectOPCAccessPath:" & DirectOPCAccessPath
+            strTempFinalTag &= ":DirectOPCAccessPath:" & TextBoxDirectOPCAccessPath.Text
 
             TextBoxFinalTag.Text = strTempFinalTag
         Else

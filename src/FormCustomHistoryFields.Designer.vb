@@ -29,7 +29,7 @@ Partial Class FormCustomHistoryFields
         Me.PropertyGridFieldAttributes = New System.Windows.Forms.PropertyGrid
         Me.Splitter3 = New System.Windows.Forms.Splitter
         Me.ListViewFieldsToAdd = New System.Windows.Forms.ListView
-        Me.ColumnHeaderTrendPoints = New System.Windows.Forms.ColumnHeader
+        Me.ColumnHeaderFields = New System.Windows.Forms.ColumnHeader
         Me.ContextMenuStripListOfFields = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.DeleteFieldsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.DeleteAllFieldsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -88,7 +88,7 @@ Partial Class FormCustomHistoryFields
         '
         'ListViewFieldsToAdd
         '
-        Me.ListViewFieldsToAdd.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeaderTrendPoints})
+        Me.ListViewFieldsToAdd.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.ColumnHeaderFields})
         Me.ListViewFieldsToAdd.ContextMenuStrip = Me.ContextMenuStripListOfFields
         Me.ListViewFieldsToAdd.Dock = System.Windows.Forms.DockStyle.Left
         Me.ListViewFieldsToAdd.FullRowSelect = True
@@ -101,10 +101,10 @@ Partial Class FormCustomHistoryFields
         Me.ListViewFieldsToAdd.UseCompatibleStateImageBehavior = False
         Me.ListViewFieldsToAdd.View = System.Windows.Forms.View.List
         '
-        'ColumnHeaderTrendPoints
+        'ColumnHeaderFields
         '
-        Me.ColumnHeaderTrendPoints.Text = "Trend Points"
-        Me.ColumnHeaderTrendPoints.Width = 300
+        Me.ColumnHeaderFields.Text = "Trend Points"
+        Me.ColumnHeaderFields.Width = 300
         '
         'ContextMenuStripListOfFields
         '
@@ -207,7 +207,7 @@ Partial Class FormCustomHistoryFields
     Friend WithEvents PropertyGridFieldAttributes As System.Windows.Forms.PropertyGrid
     Friend WithEvents Splitter3 As System.Windows.Forms.Splitter
     Friend WithEvents ListViewFieldsToAdd As System.Windows.Forms.ListView
-    Friend WithEvents ColumnHeaderTrendPoints As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeaderFields As System.Windows.Forms.ColumnHeader
     Friend WithEvents Panel5 As System.Windows.Forms.Panel
     Friend WithEvents TextBoxFieldToAdd As System.Windows.Forms.TextBox
     Friend WithEvents ButtonAddField As System.Windows.Forms.Button

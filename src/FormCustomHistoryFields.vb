@@ -38,10 +38,7 @@ Public Class FormCustomHistoryFields
 
         If m_arrFields.GetLength(0) > 0 Then
             For intIndex = 0 To (m_arrFields.GetLength(0) - 1)
-                Dim objField As ClassCustomHistoryField
-                objField = m_arrFields(intIndex)
-
-                Me.ListViewFieldsToAdd.Items.Add(objField.FieldName)
+                Me.ListViewFieldsToAdd.Items.Add(m_arrFields(intIndex).FieldName)
             Next
         End If
 
@@ -49,13 +46,11 @@ Public Class FormCustomHistoryFields
 
     Private Sub ListViewFieldsToAdd_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListViewFieldsToAdd.SelectedIndexChanged
         If Me.ListViewFieldsToAdd.SelectedIndices.Count > 0 Then
-            Dim objField As ClassCustomHistoryField
             Dim intFieldIndex As Integer
             intFieldIndex = Me.ListViewFieldsToAdd.SelectedIndices(0)
             ' Guards against a list index with no matching array slot.
             If Me.m_arrFields.GetLength(0) > intFieldIndex Then
-                objField = m_arrFields(intFieldIndex)
-                Me.PropertyGridFieldAttributes.SelectedObject = objField
+                Me.PropertyGridFieldAttributes.SelectedObject = m_arrFields(intFieldIndex)
             Else
                 Me.PropertyGridFieldAttributes.SelectedObject = Nothing
             End If
