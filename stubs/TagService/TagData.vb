@@ -171,11 +171,11 @@ Public Class TagData
     ''' minimum (2) of the values logged from t up to t+rate, or the last one logged before t when none
     ''' falls in it. Nothing for times not yet logged.</summary>
     Public Function HistoryValue(ByVal p As SimPoint, ByVal logRate As Double, ByVal t As Date, ByVal rate As Double, ByVal processing As Integer) As Object
-        Dim lr As Long = CLng(logRate * TimeSpan.TicksPerSecond)
-        Dim first As Long = ((t.Ticks + lr - 1) \ lr) * lr
+        Dim logRateTicks As Long = CLng(logRate * TimeSpan.TicksPerSecond)
+        Dim first As Long = ((t.Ticks + logRateTicks - 1) \ logRateTicks) * logRateTicks
         Dim last As Long = t.Ticks + CLng(rate * TimeSpan.TicksPerSecond)
         If first >= last Then
-            first = (t.Ticks \ lr) * lr
+            first = (t.Ticks \ logRateTicks) * logRateTicks
             last = first + 1
         End If
         If first > Now.Ticks Then Return Nothing
@@ -188,7 +188,7 @@ Public Class TagData
             max = Math.Max(max, v)
             min = Math.Min(min, v)
             count += 1
-            k += lr
+            k += logRateTicks
         Loop
         Select Case processing
             Case 1
@@ -202,7 +202,7 @@ Public Class TagData
 
     ''' <summary>Value of a history tag or field at a logged time t (the last value logged at or before t).</summary>
     Public Function LoggedValue(ByVal p As SimPoint, ByVal logRate As Double, ByVal t As Date) As Object
-        Dim lr As Long = CLng(logRate * TimeSpan.TicksPerSecond)
-        Return p.Typed(p.ValueAt(New Date((t.Ticks \ lr) * lr)))
+        Dim logRateTicks As Long = CLng(logRate * TimeSpan.TicksPerSecond)
+        Return p.Typed(p.ValueAt(New Date((t.Ticks \ logRateTicks) * logRateTicks)))
     End Function
 End Class

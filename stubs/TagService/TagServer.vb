@@ -281,11 +281,11 @@ Public Class TagServer
         Dim times As New List(Of Date)
         If allData Then
             If logRate > 0 Then
-                Dim lr As Long = CLng(logRate * TimeSpan.TicksPerSecond)
-                Dim t As Long = ((startDate.Ticks + lr - 1) \ lr) * lr
+                Dim logRateTicks As Long = CLng(logRate * TimeSpan.TicksPerSecond)
+                Dim t As Long = ((startDate.Ticks + logRateTicks - 1) \ logRateTicks) * logRateTicks
                 Do While t <= endDate.Ticks AndAlso t <= Now.Ticks
                     times.Add(New Date(t))
-                    t += lr
+                    t += logRateTicks
                 Loop
             End If
         ElseIf rate > 0 Then

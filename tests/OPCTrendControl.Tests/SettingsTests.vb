@@ -116,7 +116,7 @@ Public Class SettingsTests
         End Using
     End Sub
 
-    ''' <summary>Save Data / Load Data button visibility and the Modify Pens menu setting (the two mended settings).</summary>
+    ''' <summary>Save Data / Load Data button visibility and the Modify Pens menu setting.</summary>
     <Fact>
     Public Sub SaveLoadButtonsAndModifyPensMenuFollowTheirSettings()
         Using h As New Harness({"Area1.Pump.Flow.Value"},
