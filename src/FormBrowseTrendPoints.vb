@@ -2037,7 +2037,6 @@ Public Class FormBrowseTrendPoints
         Dim writer As IO.StreamWriter = Nothing
         Dim data, penstr, CfgFileName As String
         Dim Pen As ClassPen
-        Dim ColorText As String
 
         SaveFileDialog_ExportCSV.FileName = ""
         If SaveFileDialog_ExportCSV.ShowDialog = DialogResult.OK Then
@@ -2113,20 +2112,11 @@ Public Class FormBrowseTrendPoints
 
                         penstr &= "," & Pen.LineBorderStyleFactor.ToString
 
-                        ' Color.ToString gives "Color [Red]" for a named color; stripping the
-                        ' wrapper leaves "Red" for import. Other colors are written as #RRGGBB,
-                        ' which holds no comma.
-                        ColorText = If(Pen.LineBorderColor.IsNamedColor, Pen.LineBorderColor.ToString, ColorTranslator.ToHtml(Pen.LineBorderColor))
-                        ColorText = ColorText.Replace("Color [", "")
-                        ColorText = ColorText.Replace("]", "")
-                        penstr &= "," & ColorText
+                        penstr &= "," & CSVColorText(Pen.LineBorderColor)
 
                         penstr &= "," & Pen.LineBorderWidth.ToString("0")
 
-                        ColorText = If(Pen.LineFillColor.IsNamedColor, Pen.LineFillColor.ToString, ColorTranslator.ToHtml(Pen.LineFillColor))
-                        ColorText = ColorText.Replace("Color [", "")
-                        ColorText = ColorText.Replace("]", "")
-                        penstr &= "," & ColorText
+                        penstr &= "," & CSVColorText(Pen.LineFillColor)
 
                         Select Case Pen.MarkerStyle
                             Case ClassPen.MarkerStyleTypes.Bar
@@ -2159,15 +2149,9 @@ Public Class FormBrowseTrendPoints
 
                         penstr &= "," & Pen.MarkerSize.ToString("0")
 
-                        ColorText = If(Pen.MarkerBorderColor.IsNamedColor, Pen.MarkerBorderColor.ToString, ColorTranslator.ToHtml(Pen.MarkerBorderColor))
-                        ColorText = ColorText.Replace("Color [", "")
-                        ColorText = ColorText.Replace("]", "")
-                        penstr &= "," & ColorText
+                        penstr &= "," & CSVColorText(Pen.MarkerBorderColor)
 
-                        ColorText = If(Pen.MarkerFillColor.IsNamedColor, Pen.MarkerFillColor.ToString, ColorTranslator.ToHtml(Pen.MarkerFillColor))
-                        ColorText = ColorText.Replace("Color [", "")
-                        ColorText = ColorText.Replace("]", "")
-                        penstr &= "," & ColorText
+                        penstr &= "," & CSVColorText(Pen.MarkerFillColor)
 
 
                         If Pen.ShowValues = True Then
@@ -2217,6 +2201,18 @@ Public Class FormBrowseTrendPoints
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' The text CSVExport writes for a pen colour. Color.ToString gives "Color [Red]" for a named
+    ''' color; stripping the wrapper leaves "Red" for import. Other colors are written as #RRGGBB,
+    ''' which holds no comma.
+    ''' </summary>
+    Private Function CSVColorText(ByVal PenColor As Color) As String
+        Dim ColorText As String = If(PenColor.IsNamedColor, PenColor.ToString, ColorTranslator.ToHtml(PenColor))
+        ColorText = ColorText.Replace("Color [", "")
+        ColorText = ColorText.Replace("]", "")
+        Return ColorText
+    End Function
     Private Sub TextBoxPenToAdd_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextBoxPenToAdd.TextChanged
         'Update the Tag
         UpdateFinalTag()
